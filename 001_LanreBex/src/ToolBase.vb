@@ -353,7 +353,7 @@ Module ToolBase
     ''' </summary>
     Friend Sub ReleaseCOM(ByVal this As Object)
 
-        If this IsNot Nothing Then
+        If this IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(this) Then
             Runtime.InteropServices.Marshal.ReleaseComObject(this)
             this = Nothing
         End If

@@ -3,7 +3,7 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 Imports System.Reflection
-Imports SolidEdgeFramework_PBU
+Imports SolidEdgeFramework_VALRETIA
 Imports System.IO
 Imports log4net
 Imports log4net.Config
@@ -52,8 +52,8 @@ Public Class PBUAddin
 
         m_addin = AddInInstance
         ' Throws InvalidCastException if the passed object does not implement
-        ' SolidEdgeFramework_PBU.Application.
-        m_application = DirectCast(Application, SolidEdgeFramework_PBU.Application)
+        ' SolidEdgeFramework_VALRETIA.Application.
+        m_application = DirectCast(Application, SolidEdgeFramework_VALRETIA.Application)
         Dim myMajorVersion As Integer
         Dim sver As String = m_application.Version
         Dim strs() As String = sver.Split(New [Char]() {"."c})
@@ -111,13 +111,13 @@ Public Class PBUAddin
         ' and cleared just below.
         TerminateCommands()
 
-        If m_addin IsNot Nothing Then
+        If m_addin IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(m_addin) Then
             ' ReleaseComObject drops the runtime wrapper's reference, and clearing the field keeps
             ' later calls from using a released wrapper.
             System.Runtime.InteropServices.Marshal.ReleaseComObject(m_addin)
             m_addin = Nothing
         End If
-        If m_application IsNot Nothing Then
+        If m_application IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(m_application) Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(m_application)
             m_application = Nothing
         End If
@@ -209,9 +209,9 @@ Public Class PBUAddin
         ' only once at least one button is found, so until then the search repeats on every UI
         ' update.
         If _DoInitButtons Then
-            Dim SeEnv As SolidEdgeFramework_PBU.Environment
-            Dim cmdbtn As SolidEdgeFramework_PBU.CommandBarButton = Nothing
-            Dim cmdbars As SolidEdgeFramework_PBU.CommandBars = Nothing
+            Dim SeEnv As SolidEdgeFramework_VALRETIA.Environment
+            Dim cmdbtn As SolidEdgeFramework_VALRETIA.CommandBarButton = Nothing
+            Dim cmdbars As SolidEdgeFramework_VALRETIA.CommandBars = Nothing
             SeEnv = m_application.Environments.Item(m_application.ActiveEnvironment)
             cmdbars = SeEnv.CommandBars
             Dim cmdIndex As Integer
@@ -304,7 +304,7 @@ Public Class PBUAddin
     ''' ArgumentException for a non-COM object.
     ''' </summary>
     Private Sub ReleaseCOM(ByVal ThisObject As Object)
-        If ThisObject IsNot Nothing Then
+        If ThisObject IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(ThisObject) Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(ThisObject)
         End If
     End Sub

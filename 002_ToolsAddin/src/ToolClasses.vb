@@ -1,5 +1,5 @@
-Imports PBUTool.PBUToolInterfaces
-Imports SolidEdgeFramework_PBU
+Imports VALRETIATool.VALRETIAToolInterfaces
+Imports SolidEdgeFramework_VALRETIA
 
 ''' <summary>
 ''' Environments are sorted by lowercase CATID. AddEnvironment and ContainsKey lower-case the key

@@ -1,10 +1,10 @@
 Imports System.Runtime.InteropServices
 Imports System.IO
-Imports SolidEdgeFramework_PBU
+Imports SolidEdgeFramework_VALRETIA
 Imports log4net
 Imports System.Reflection
 Imports INIFileInteropVB.INIFile
-Imports SolidEdgeInstallData_PBU
+Imports SolidEdgeInstallData_VALRETIA
 Imports INIFileInteropVB
 
 Module mod_Commands
@@ -62,7 +62,7 @@ Module mod_Commands
         End With
     End Sub
 
-    Sub InitCommands(ByVal CurrentSeVersion As Integer, ByVal SEAppl As SolidEdgeFramework_PBU.Application)
+    Sub InitCommands(ByVal CurrentSeVersion As Integer, ByVal SEAppl As SolidEdgeFramework_VALRETIA.Application)
         Dim strLang As String
         Dim dgbModus As Boolean
 
@@ -307,7 +307,7 @@ Module mod_Commands
             objInstallData = New SEInstallData
             PrefLanguage = System.Globalization.CultureInfo.GetCultureInfo(objInstallData.GetLanguageID()).Name
             LangFound = LangFound & ", SE: " & PrefLanguage
-            If objInstallData IsNot Nothing Then
+            If objInstallData IsNot Nothing AndAlso Marshal.IsComObject(objInstallData) Then
                 Marshal.ReleaseComObject(objInstallData)
             End If
         End If
