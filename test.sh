@@ -31,7 +31,8 @@ for proj in tests/*/*.vbproj; do
   cp -rn deploy/. "$out/"
   runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)
   cp -n "$runner"/* "$out/"
-  (cd "$out" && xvfb-run -a mono xunit.console.exe "$name.dll" -noshadow -nologo -xml results.xml) | tee /tmp/$name.log
+  rm -f "$out/results.xml"
+  (cd "$out" && timeout 900 xvfb-run -a mono xunit.console.exe "$name.dll" -noshadow -nologo -xml results.xml) | tee /tmp/$name.log
   p=$(grep -o 'passed="[0-9]*"' "$out/results.xml" | head -1 | grep -o '[0-9]*')
   f=$(grep -o 'failed="[0-9]*"' "$out/results.xml" | head -1 | grep -o '[0-9]*')
   passed=$((passed+${p:-0})); failed=$((failed+${f:-1}))

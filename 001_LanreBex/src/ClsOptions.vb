@@ -273,12 +273,14 @@ Friend Class ClsOptions
                     PropInfo.SetValue(Opt, DefaultValueAttribute.Value)
                 End If
 
+                ' A list is stored as Entry0, Entry1, ..., so its first item tells whether it is there.
+                Dim StoredEntry As String = PropInfo.DisplayName & If(PropInfo.PropertyType.Name.StartsWith("List"), "0", "")
                 ' set and initialise
                 Select Case Scope
                     Case OptionEntry.OptionScope.GlobalOption
                         ' The entry is written only when it is missing, so values already in the
                         ' file are never overwritten on start.
-                        If CreateValue AndAlso Not Me._GlobalProfile.HasEntry(CurrentSectionName, PropInfo.DisplayName) Then
+                        If CreateValue AndAlso Not Me._GlobalProfile.HasEntry(CurrentSectionName, StoredEntry) Then
                             SetProfileValueByType(_GlobalProfile, CurrentSectionName, PropInfo.DisplayName, PropInfo.GetValue(Opt))
                         End If
                         ' The current value, either the attribute default or the existing value,
@@ -287,7 +289,7 @@ Friend Class ClsOptions
                         ' value is Nothing reads back as Nothing.
                         PropInfo.SetValue(Opt, GetProfileValueByType(_GlobalProfile, CurrentSectionName, PropInfo.DisplayName, PropInfo.GetValue(Opt)))
                     Case OptionEntry.OptionScope.PrivateOption
-                        If CreateValue AndAlso Not Me._UserProfile.HasEntry(CurrentSectionName, PropInfo.DisplayName) Then
+                        If CreateValue AndAlso Not Me._UserProfile.HasEntry(CurrentSectionName, StoredEntry) Then
                             SetProfileValueByType(_UserProfile, CurrentSectionName, PropInfo.DisplayName, PropInfo.GetValue(Opt))
                         End If
                         PropInfo.SetValue(Opt, GetProfileValueByType(_UserProfile, CurrentSectionName, PropInfo.DisplayName, PropInfo.GetValue(Opt)))

@@ -552,7 +552,7 @@ Module SE_Dimensions
                         UpperTol = TempDouble
                         LowerTol = LowerDouble
                     End If
-                ElseIf SEDim.DisplayType = 11 Then
+                ElseIf SEDim.DisplayType = 11 And TempDouble > DimValue / 2 Then
                     'Class and limits
                     UpperTol = System.Math.Round(TempDouble - DimValue, 3)
                     LowerTol = -System.Math.Round(DimValue + LowerDouble, 3)
@@ -691,7 +691,7 @@ Module SE_Dimensions
                     ' values are limits or deviations.
                     If TempDouble > DimValue / 2 Then
                         UpperTol = System.Math.Round(TempDouble - DimValue, 3)
-                        LowerTol = System.Math.Round(DimValue + LowerDouble, 3)
+                        LowerTol = -System.Math.Round(DimValue + LowerDouble, 3)
                     Else
                         UpperTol = TempDouble
                         LowerTol = LowerDouble

@@ -951,7 +951,7 @@ Module SE_TolTabelle
             Case TolTableProperties.TableForm.ToleranceUpperLower
                 width = properties.BreiteMass + properties.BreiteMindestmass + properties.BreiteHoechstmass + properties.BreiteAbmass
             Case TolTableProperties.TableForm.UpperLower
-                width = properties.BreiteMass + properties.BreiteAbmass + properties.BreiteGrenzmass
+                width = properties.BreiteMass + properties.BreiteHoechstmass + properties.BreiteMindestmass
         End Select
 
         ' The height is LineHeight times count. Example: 5 rows at 0.008 gives 0.040.
@@ -1152,9 +1152,9 @@ Module SE_TolTabelle
             For Each rc As MyRectangle In listRC
                 If rc.AreaIntersects(rcTest) Then
                     If XIncrement Then
-                        ' Moves right by the overlap measured from the obstacle's left edge plus
-                        ' one line width of gap.
-                        rcTest.Move(rcTest.XMax - rc.XMin + lineWidth, 0)
+                        ' Moves right so that the left edge lands one line width right of the
+                        ' obstacle's right edge.
+                        rcTest.Move(rc.XMax - rcTest.XMin + lineWidth, 0)
 
                         If rcTest.XMax > maxWidth Then
                             Return rcCheck
