@@ -18,6 +18,7 @@ done
 cp 001_LanreBex/src/bin/Release/Languages/*.xml deploy/Languages/
 gcc -shared -fPIC -o deploy/libuser32.so stubs/native/win32.c
 cp deploy/libuser32.so deploy/libkernel32.so
+cp deploy/libuser32.so deploy/Tools/   # Mono looks for the tool's user32 imports beside the tool
 cp stubs/*.xml deploy/ 2>/dev/null || true
 set +e
 

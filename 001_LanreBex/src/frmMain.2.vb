@@ -63,6 +63,19 @@ Partial Public Class frmMain
 
     End Sub
 
+    ''' <summary>
+    ''' Load runs only at the first Show, but the form is hidden and shown again on every start of
+    ''' the command, so each showing fills it from the current sheet's attributes. initialized is
+    ''' cleared first, so the column boxes of the last showing are not read back while filling.
+    ''' </summary>
+    Private Sub frmMain_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
+        If Not Me.Visible Then Return
+        FormTabAttributes = CType(MyTCommandInfo.ToolSteps, Command1Steps).TabAttributes.ShallowCopy
+        initialized = False
+        InitializeForm(MyTCommandInfo)
+        InitializeTable()
+    End Sub
+
     Private Sub frmMain_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.LostFocus
 
 
@@ -507,7 +520,6 @@ Partial Public Class frmMain
 
         If (dblValue > 0) Then
             ' Datenübernahme
-            TextBoxBottomL.Text = SE_TolTabelle.FormatLength(dblValue)
             FormTabAttributes.LineWidth = dblValue
         Else
             System.Windows.Forms.MessageBox.Show(

@@ -154,8 +154,6 @@ Partial Public Class frmMain
     ''' back on only at the end of this method.
     ''' </summary>
     Public Sub UpdateSheet(ByVal DeleteTable As Boolean)
-        Dim SheetSizeisMetric As Object = Nothing
-
         MyTCommandInfo.Parent.SEApplication.ScreenUpdating = False
         Me.ToolBar1.Enabled = False
         Me.TabControl1.Enabled = False
@@ -173,11 +171,6 @@ Partial Public Class frmMain
             ' The layer switch brackets the drawing, so the previous layer is active again
             ' afterwards.
             SE_TolTabelle.SetupLayer()
-
-            MyTCommandInfo.Parent.SEApplication.GetGlobalParameter(SolidEdgeFramework_VALRETIA.ApplicationGlobalConstants.seApplicationGlobalSheetSizeIsMetric, _
-                                            SheetSizeisMetric)
-            ' The metric flag has to reach SE_Dimensions before the table is drawn.
-            SE_Dimensions.SE_ClassesFile = SheetSizeisMetric
 
             SE_TolTabelle.PasTab_Zeichnen(FormTabAttributes, FormTabAttributes.Filter, _
                                         ProgressBar1, MyTCommandInfo.Parent.NLS)

@@ -8,7 +8,7 @@ Imports SolidEdgeFrameworkSupport_VALRETIA
 Imports SolidEdgeDraft_VALRETIA
 
 ''' <summary>
-''' &lt;Drawing version language sheetSizeIsMetric classFit units&gt; holds &lt;Sheet name section
+''' &lt;Drawing version language classFit units&gt; holds &lt;Sheet name section
 ''' width height sizeOption background backgroundVisible activeLayer&gt; elements, each with Layer,
 ''' TextBox, Dimension, Line, Group, Block and AttributeSet children. Lengths are in metres.
 ''' </summary>
@@ -44,7 +44,6 @@ Public Module DrawingFile
         Dim ClassFit As String = Txt(Root, "classFit", "ClassFits.txt")
         App.GlobalParameters(ApplicationGlobalConstants.seApplicationGlobalClassFit) =
             Path.Combine(Path.GetDirectoryName(GetType(DrawingFile).Assembly.Location), ClassFit)
-        App.GlobalParameters(ApplicationGlobalConstants.seApplicationGlobalSheetSizeIsMetric) = Txt(Root, "sheetSizeIsMetric", "true") = "true"
         Doc.UnitsOfMeasure.Item(1).Units = CType([Enum].Parse(GetType(DistanceUnitConstants), Txt(Root, "units", "igMillimeters")), Integer)
         For Each SE In Root.Elements("Sheet")
             Dim Sh As New Sheet With {.Name = Txt(SE, "name"), .BackgroundVisible = Flag(SE, "backgroundVisible")}
@@ -60,7 +59,7 @@ Public Module DrawingFile
                 Box.Text = Txt(TE, "text") : Box.Layer = Txt(TE, "layer", Box.Layer)
                 Box.FixedWidth = Num(TE, "width") : Box.FixedHeight = Num(TE, "height")
                 Box.Edit.TextSize = Num(TE, "size", 0.0035) : Box.Edit.Font = Txt(TE, "font", Box.Edit.Font)
-                Box.Edit.HorizontalAlignment = CType(Num(TE, "align", 1), TextHorizontalAlignmentConstants)
+                Box.Edit.HorizontalAlignment = CType(Num(TE, "align"), TextHorizontalAlignmentConstants)
                 Box.BorderOffset = Num(TE, "borderOffset") : Box.BorderLineWidth = Num(TE, "borderWidth")
             Next
             For Each DE In SE.Elements("Dimension")
@@ -119,7 +118,6 @@ Public Module DrawingFile
     Public Sub Save(ByVal Doc As DraftDocument, ByVal FileName As String)
         Dim App As Application = Doc.Application
         Dim Root = <Drawing version=<%= App.Version %> language=<%= SolidEdgeInstallData_VALRETIA.SEInstallData.LanguageID %>
-                       sheetSizeIsMetric=<%= If(CBool(App.GlobalParameters(ApplicationGlobalConstants.seApplicationGlobalSheetSizeIsMetric)), "true", "false") %>
                        classFit=<%= Path.GetFileName(CStr(App.GlobalParameters(ApplicationGlobalConstants.seApplicationGlobalClassFit))) %>
                        units=<%= CType(Doc.UnitsOfMeasure.Item(1).Units, DistanceUnitConstants).ToString %>>
                        <%= From Sh In Doc.Sheets Select

@@ -35,7 +35,6 @@ Namespace SolidEdgeFramework_VALRETIA
 
     Public Enum ApplicationGlobalConstants
         seApplicationGlobalClassFit = 1
-        seApplicationGlobalSheetSizeIsMetric = 2
     End Enum
 
     Public Enum DistanceUnitConstants
@@ -181,7 +180,7 @@ Namespace SolidEdgeFramework_VALRETIA
         Public ReadOnly Property ActiveWindow As New Window
         Public Property OLERequestPendingTimeout As Integer
         Public Property OLEServerBusyTimeout As Integer
-        ''' <summary>Global parameters such as the class-fit file and the metric sheet-size flag.</summary>
+        ''' <summary>Global parameters: the class-fit file.</summary>
         Public ReadOnly Property GlobalParameters As New Dictionary(Of ApplicationGlobalConstants, Object)
 
         Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants

@@ -25,9 +25,9 @@ Namespace SolidEdgeFrameworkSupport_VALRETIA
     End Class
 
     Public Enum TextHorizontalAlignmentConstants
-        igTextHJustLeft = 1
-        igTextHJustCentered = 2
-        igTextHJustRight = 3
+        igTextHJustLeft = 0
+        igTextHJustCentered = 1
+        igTextHJustRight = 2
     End Enum
 
     Public Enum TextPlacementTypeConstants

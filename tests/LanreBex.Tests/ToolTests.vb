@@ -59,7 +59,7 @@ Public Class ToolTests
         Dim Count As Integer
         Dim T As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler T.Tick, Sub()
-                               For Each F As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
+                               For Each F In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
                                    Count += 1
                                    F.Close()
                                Next
