@@ -300,8 +300,8 @@ Public Class PBUAddin
 
 
     ''' <summary>
-    ''' Skips Nothing, so callers may pass a lookup that found no object. ReleaseComObject throws
-    ''' ArgumentException for a non-COM object.
+    ''' Skips Nothing, so callers may pass a lookup that found no object, and objects that are no
+    ''' COM objects, for which ReleaseComObject would throw ArgumentException.
     ''' </summary>
     Private Sub ReleaseCOM(ByVal ThisObject As Object)
         If ThisObject IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(ThisObject) Then
