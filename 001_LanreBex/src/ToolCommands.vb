@@ -55,7 +55,6 @@ Namespace VALRETIA.Framework
     End Class
 
     Friend Class ToolCommandInfo
-        Friend ReadOnly Property Index As Integer
         Friend ReadOnly Property Parent As ClsToolCommands
         Friend Property ToolSteps As CommandSteps
         Friend Property RunAndTerminate As Boolean
@@ -64,7 +63,6 @@ Namespace VALRETIA.Framework
         Friend Property DialogFloating As Boolean = True
 
         Public Sub New(ByVal Index As Integer, ByVal Commands As ClsToolCommands)
-            Me.Index = Index
             Parent = Commands
         End Sub
 

@@ -17,7 +17,6 @@ Namespace SolidEdgeDraft_VALRETIA
     Public Class SheetSetup
         Public Property SheetWidth As Double = 0.42
         Public Property SheetHeight As Double = 0.297
-        Public Property SheetSizeOption As Integer
     End Class
 
     ''' <summary>A working or background sheet with everything that lies on it.</summary>
@@ -55,7 +54,6 @@ Namespace SolidEdgeDraft_VALRETIA
 
     Public Class BlockOccurrence
         Public ReadOnly Property BlockView As New BlockView
-        Public Property Name As String = ""
 
         ''' <summary>The bounding box of the block's lines.</summary>
         Public Sub Range(ByRef XMin As Double, ByRef YMin As Double, ByRef XMax As Double, ByRef YMax As Double)

@@ -9,7 +9,7 @@ Imports SolidEdgeDraft_VALRETIA
 
 ''' <summary>
 ''' &lt;Drawing version language classFit units&gt; holds &lt;Sheet name section
-''' width height sizeOption background backgroundVisible activeLayer&gt; elements, each with Layer,
+''' width height background backgroundVisible activeLayer&gt; elements, each with Layer,
 ''' TextBox, Dimension, Line, Group, Block and AttributeSet children. Lengths are in metres.
 ''' </summary>
 Public Module DrawingFile
@@ -50,7 +50,6 @@ Public Module DrawingFile
             Sh.Section.Type = If(Txt(SE, "section") = "Background", SheetSectionTypeConstants.igBackgroundSection, SheetSectionTypeConstants.igWorkingSection)
             Sh.SheetSetup.SheetWidth = Num(SE, "width", 0.42)
             Sh.SheetSetup.SheetHeight = Num(SE, "height", 0.297)
-            Sh.SheetSetup.SheetSizeOption = CInt(Num(SE, "sizeOption"))
             For Each LE In SE.Elements("Layer")
                 If Sh.Layers.List.Find(Function(l) l.Name = Txt(LE, "name")) Is Nothing Then Sh.Layers.Add(Txt(LE, "name"))
             Next
@@ -79,7 +78,7 @@ Public Module DrawingFile
                 Sh.Groups.All.Add(G)
             Next
             For Each BE In SE.Elements("Block")
-                Dim B As New BlockOccurrence With {.Name = Txt(BE, "name")}
+                Dim B As New BlockOccurrence
                 ReadLines(BE, B.BlockView.Lines2d)
                 Sh.BlockOccurrences.All.Add(B)
             Next
@@ -122,7 +121,7 @@ Public Module DrawingFile
                        units=<%= CType(Doc.UnitsOfMeasure.Item(1).Units, DistanceUnitConstants).ToString %>>
                        <%= From Sh In Doc.Sheets Select
                            <Sheet name=<%= Sh.Name %> section=<%= If(Sh.Section.Type = SheetSectionTypeConstants.igBackgroundSection, "Background", "Working") %>
-                               width=<%= S(Sh.SheetSetup.SheetWidth) %> height=<%= S(Sh.SheetSetup.SheetHeight) %> sizeOption=<%= Sh.SheetSetup.SheetSizeOption %>
+                               width=<%= S(Sh.SheetSetup.SheetWidth) %> height=<%= S(Sh.SheetSetup.SheetHeight) %>
                                background=<%= If(Sh.Background Is Nothing, Nothing, Sh.Background.Name) %> backgroundVisible=<%= If(Sh.BackgroundVisible, "true", "false") %>
                                activeLayer=<%= Sh.Layers.ActiveLayer.Name %> active=<%= If(Sh Is Doc.ActiveSheet, "true", Nothing) %>>
                                <%= From L In Sh.Layers.List Select <Layer name=<%= L.Name %>/> %>
@@ -138,7 +137,7 @@ Public Module DrawingFile
                                        align=<%= CInt(T.Edit.HorizontalAlignment) %> borderOffset=<%= S(T.BorderOffset) %> borderWidth=<%= S(T.BorderLineWidth) %>/> %>
                                <%= WriteLines(Sh.Lines2d) %>
                                <%= From G In Sh.Groups.All Select <Group><%= WriteLines(G.Lines2d) %></Group> %>
-                               <%= From B In Sh.BlockOccurrences.All Select <Block name=<%= B.Name %>><%= WriteLines(B.BlockView.Lines2d) %></Block> %>
+                               <%= From B In Sh.BlockOccurrences.All Select <Block><%= WriteLines(B.BlockView.Lines2d) %></Block> %>
                                <%= From A In Sh.AttributeSets.List Select
                                    <AttributeSet name=<%= A.Name %>><%= From At In A.Values Select <Attribute name=<%= At.Key %>><%= CStr(At.Value) %></Attribute> %></AttributeSet> %>
                            </Sheet> %>

@@ -162,9 +162,8 @@ Namespace SolidEdgeFramework_VALRETIA
     End Class
 
     Public Class Window
-        Public Property Updates As Integer
+        ''' <summary>Redraws the window; the stand-in draws nothing.</summary>
         Public Sub Update()
-            Updates += 1
         End Sub
     End Class
 
