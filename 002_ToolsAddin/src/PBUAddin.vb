@@ -221,7 +221,8 @@ Public Class PBUAddin
 
                 For cmdIndex = 0 To (.CommandIds.Count - 1)
                     ' Buttons are found by the ID Solid Edge assigned (SECommandIds), not by the
-                    ' add-in's own CommandIds.
+                    ' add-in's own CommandIds. The button of the previous index is released first.
+                    ReleaseCOM(cmdbtn)
                     cmdbtn = DirectCast(cmdbars.FindControl(SeControlType.SeControlTypeCommandBarButton, .SECommandIds(cmdIndex), Nothing, Nothing), CommandBarButton)
                     If cmdbtn IsNot Nothing Then
                         _DoInitButtons = False
@@ -364,11 +365,11 @@ Public Class PBUAddin
                 descKey.Close()
             End If
 
-            key.CreateSubKey("Implemented Categories\{26B1D2D1-2B03-11d2-B589-080036E8B802}")
+            key.CreateSubKey("Implemented Categories\{26B1D2D1-2B03-11d2-B589-080036E8B802}").Close()
             For indexNum As Integer = 0 To (Environ.Count - 1)
                 Console.WriteLine("Register for environment " & Environ.Values(indexNum).ID & "(" & Environ.Values(indexNum).Name & ")")
                 ' AddEnvironment stores IDs in lowercase, so these subkeys use lowercase CATIDs.
-                key.CreateSubKey("Environment Categories\" & Environ.Values(indexNum).ID)
+                key.CreateSubKey("Environment Categories\" & Environ.Values(indexNum).ID).Close()
             Next
 
             Console.WriteLine("Assembly location " & Path.GetDirectoryName(t.Assembly.Location))
@@ -386,7 +387,8 @@ Public Class PBUAddin
                 helpkey.Close()
             End If
         Catch ex As Exception
-
+            ' The caller (regasm) reports the failure; the keys are closed below.
+            Throw
         Finally
             ' descKey may already be closed in the Try; closing it again has no effect.
             If (descKey IsNot Nothing) Then

@@ -130,6 +130,7 @@ Class SEAddinTools
                             Exit For
                         End If
                     Catch ex As Exception
+                        logger.Error("InitializeTool " & _SEAddinTools.Values(i).ToolName & ": " & ex.Message)
                     End Try
                 End If
                 _SEAddinTools.Values(i).Initalised = IsInit

@@ -62,6 +62,17 @@ Public Class AddinTests
         Assert.Null(Registry.ClassesRoot.OpenSubKey("CLSID\{535f00bd-bc62-472e-9ed2-0f8d397947ef}"))
         PBUAddin.RegisterFunction(GetType(PBUAddin))
         Assert.Null(Registry.ClassesRoot.OpenSubKey("CLSID\{535f00bd-bc62-472e-9ed2-0f8d397947ef}\Help"))
+
+        ' A registry failure (here a file where Mono keeps the CLSID key) reaches the caller.
+        PBUAddin.UnregisterFunction(GetType(PBUAddin))
+        Dim KeyDir As String = Path.Combine(If(System.Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "/etc/mono/registry"),
+                                            "ClassesRoot", "clsid", "{535f00bd-bc62-472e-9ed2-0f8d397947ef}")
+        File.WriteAllText(KeyDir, "")
+        Try
+            Assert.ThrowsAny(Of Exception)(Sub() PBUAddin.RegisterFunction(GetType(PBUAddin)))
+        Finally
+            File.Delete(KeyDir)
+        End Try
     End Sub
 
     <Fact>
