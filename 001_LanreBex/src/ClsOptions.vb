@@ -474,15 +474,15 @@ Friend Class ClsOptions
                     ' make sure to have a consitant data format. Reading must read same data format
                     Dim TempCulture As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
                     ' The entry is parsed with the invariant culture to match the writer, so "1.5"
-                    ' reads the same under any user locale. The result is always a Double, also
-                    ' for a Single default. A failed parse returns Nothing.
+                    ' reads the same under any user locale. The result has the type of the
+                    ' default, Double or Single. A failed parse returns Nothing.
                     Dim TempString As Object = TheProfile.GetValue(ProfileSect, ProfileEntry)
                     If TempString Is Nothing Then
                         MyRetObject = DefaultValue ' return empty entries for non existing values
                     Else
                         Dim DblValue As Double = 0.0
                         If Double.TryParse(TempString.ToString, Globalization.NumberStyles.Number, TempCulture, DblValue) Then
-                            MyRetObject = DblValue
+                            MyRetObject = Convert.ChangeType(DblValue, t)
                         End If
                     End If
                 Case Else
@@ -711,6 +711,12 @@ Friend Class ClsOptions
                                 MyCount = MyCount + 1
                             Next
                         End If
+                        ' Items left from a longer list saved before are removed, so they are not
+                        ' read back.
+                        While TheProfile.HasEntry(ProfileSect, ProfileEntry & MyCount.ToString)
+                            TheProfile.RemoveEntry(ProfileSect, ProfileEntry & MyCount.ToString)
+                            MyCount = MyCount + 1
+                        End While
 
                     ElseIf t.IsSerializable And TheProfile.GetType.ToString <> "AMS.Profile.Ini" Then
 

@@ -173,7 +173,7 @@ Module SE_Dimensions
             If SEDim.DimensionType = 11 Then
                 bAngular = True
                 bValueFilter = SEDim.Value <> 0
-            ElseIf SEDim.DimensionType = 3 Then
+            ElseIf SEDim.DimensionType = 3 Or SEDim.DimensionType = 7 Then
                 bAngular = True
             ElseIf SEDim.DimensionType = 8 Then
                 bValueFilter = SEDim.Value <> 0
@@ -555,7 +555,7 @@ Module SE_Dimensions
                 ElseIf SEDim.DisplayType = 11 And TempDouble > DimValue / 2 Then
                     'Class and limits
                     UpperTol = System.Math.Round(TempDouble - DimValue, 3)
-                    LowerTol = -System.Math.Round(DimValue + LowerDouble, 3)
+                    LowerTol = System.Math.Round(LowerDouble - DimValue, 3)
                 Else
                     'Class only or class and warning
                     UpperTol = TempDouble
@@ -570,7 +570,7 @@ Module SE_Dimensions
                     ' converted to deviations, rounded to 3 places.
                     If TempDouble > DimValue / 2 Then
                         UpperTol = System.Math.Round(TempDouble - DimValue, 3)
-                        LowerTol = -System.Math.Round(DimValue + LowerDouble, 3)
+                        LowerTol = System.Math.Round(LowerDouble - DimValue, 3)
                     Else
                         UpperTol = TempDouble
                         LowerTol = LowerDouble
@@ -691,7 +691,7 @@ Module SE_Dimensions
                     ' values are limits or deviations.
                     If TempDouble > DimValue / 2 Then
                         UpperTol = System.Math.Round(TempDouble - DimValue, 3)
-                        LowerTol = -System.Math.Round(DimValue + LowerDouble, 3)
+                        LowerTol = System.Math.Round(LowerDouble - DimValue, 3)
                     Else
                         UpperTol = TempDouble
                         LowerTol = LowerDouble

@@ -99,7 +99,7 @@ Module SE_TolTabelle
         pmt_Layer = Nothing
         Try
             If SheetAllowedForPMTable(ThisSheet) Then
-                pmt_Layer = GetPMLayer()
+                pmt_Layer = GetPMLayer(ThisSheet)
                 If pmt_Layer IsNot Nothing Then
                     ' The table counts as present only when the layer exists and holds elements.
                     ' Any COM error gives False.
@@ -159,11 +159,11 @@ Module SE_TolTabelle
         End If
     End Sub
 
-    Private Function GetPMLayer() As SolidEdgeFramework_VALRETIA.Layer
+    Private Function GetPMLayer(Optional ByVal ThisSheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing) As SolidEdgeFramework_VALRETIA.Layer
         Dim Layer As SolidEdgeFramework_VALRETIA.Layer = Nothing
         Dim TableLayer1 As String
         Dim LayerIdx As Integer
-        Dim SElayers As SolidEdgeFramework_VALRETIA.Layers = CurrentSheet.Layers
+        Dim SElayers As SolidEdgeFramework_VALRETIA.Layers = If(ThisSheet, CurrentSheet).Layers
 
         If SElayers.Count > 0 Then
             TableLayer1 = LCase(TABLE_LAYER_NAME)
@@ -372,6 +372,7 @@ Module SE_TolTabelle
         Ergebnis &= TCInfo.Parent.NLS.GetNLString("FormMainTab1.Dimensions", iHelp)
         Ergebnis &= Chr(10) & TCInfo.Parent.NLS.GetNLString("FormMainTab1.SheetHeight", iHelp, FormatLength(oSheetSetup.SheetHeight))
         Ergebnis &= Chr(10) & TCInfo.Parent.NLS.GetNLString("FormMainTab1.SheetWidth", iHelp, FormatLength(oSheetSetup.SheetWidth))
+        ToolBase.ReleaseCOM(oSheetSetup)
         Return Ergebnis
     End Function
 

@@ -32,7 +32,7 @@ Partial Public Class frmMain
                 PaperWide()
             Case "12"
                 PaperTall()
-            Case "25"
+            Case "13"
                 PaperWide()
             Case "14"
                 PaperTall()

@@ -17,6 +17,9 @@ Namespace AMS.Profile
         ''' <summary> Stores the value as text (invariant culture); creates section and entry as needed. </summary>
         Public MustOverride Sub SetValue(ByVal section As String, ByVal entry As String, ByVal value As Object)
 
+        ''' <summary> Removes the entry if it exists. </summary>
+        Public MustOverride Sub RemoveEntry(ByVal section As String, ByVal entry As String)
+
         ''' <summary> The entry converted to the type of defaultValue, or defaultValue if the
         ''' entry is missing or cannot be converted. </summary>
         Public Function GetValue(ByVal section As String, ByVal entry As String, ByVal defaultValue As Object) As Object

@@ -44,6 +44,16 @@ Namespace AMS.Profile
             doc.Save(Name)
         End Sub
 
+        Public Overrides Sub RemoveEntry(ByVal section As String, ByVal entry As String)
+            If [ReadOnly] Then Throw New InvalidOperationException("The profile is read-only: " & Name)
+
+            Dim doc As XDocument = Load()
+            Dim entryElement As XElement = Find(Find(doc.Root, "section", section), "entry", entry)
+            If entryElement Is Nothing Then Return
+            entryElement.Remove()
+            doc.Save(Name)
+        End Sub
+
         Private Function Load() As XDocument
             If File.Exists(Name) Then Return XDocument.Parse(File.ReadAllText(Name))
             Return New XDocument(New XElement("profile"))

@@ -239,6 +239,10 @@ Public Class DialogTests
             Press(F, F.TBBRefresh)
             Assert.Equal(F.CboColMode.Text, Rows.Split(CChar(vbLf))(0).Replace(" | ", " / "))
         Next
+        ' Sheet size codes shape the sheet preview, each pair tall then wide.
+        F.BlattInfoAnzeigen("12")
+        F.BlattInfoAnzeigen("13")
+        Assert.True(F.Panel1.Width > F.Panel1.Height)
         F.ButtonOK.PerformClick()
         Assert.Equal(TableForm.UpperLower, ReadPasTabAttributes(Doc.ActiveSheet).TabellenForm)
     End Sub

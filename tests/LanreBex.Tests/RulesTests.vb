@@ -66,16 +66,17 @@ Public Class RulesTests
         ClassTol.PrimaryToleranceSymbol = "H8"
         Assert.Equal("60|H8|+0.030|-0.010|60.030|59.990|", Tol(ClassTol))
         ' Limits (as limits or deviations) and unit tolerances, only when unit tolerances are read.
-        Assert.Equal("30.00||+0.020|-0.020|30.020|29.980|", Tol(Dm(0.03, 1, 4, Up:="30.02", Lo:="-29.98", Texts:="30")))
+        Assert.Equal("30.00||+0.020|-0.020|30.020|29.980|", Tol(Dm(0.03, 1, 4, Up:="30.02", Lo:="29.98", Texts:="30")))
         Assert.Equal("30.00||+0.020|-0.010|30.020|29.990|", Tol(Dm(0.03, 1, 4, Up:="0.02", Lo:="-0.01", Texts:="30")))
-        Assert.Equal("30.00||E|E|?|?|UPDATE", Tol(Dm(0.03, 1, 4, Up:="30.02", Lo:="-29.98"), ReadUnit:=False))
+        Assert.Equal("30.00||E|E|?|?|UPDATE", Tol(Dm(0.03, 1, 4, Up:="30.02", Lo:="29.98"), ReadUnit:=False))
         Assert.Equal("60||+0.100|-0.200|60.100|59.800|", Tol(Dm(0.06, 1, 15, Up:="+0.1", Lo:="-0.2", Texts:="60")))
         Assert.Equal("60||E|E|?|?|UPDATE", Tol(Dm(0.06, 1, 15, Up:="+0.1", Lo:="-0.2", Texts:="60"), ReadUnit:=False))
         ' Angles: tolerances and limits in degrees; no classes.
         Dim Angle As Dimension = Dm(Math.PI / 4, 3, 2, Up:="0.5", Lo:="0.5", Texts:="45°")
         Assert.Equal("45°||+0.500|-0.500|45.500°|44.500°|", Tol(Angle))
         Assert.Equal("45.00°||+0.500|-0.500|45.500°|44.500°|", Tol(Angle, Filter:=3, UseDisplay:=False))
-        Assert.Equal("45.00°||+0.500|-0.500|45.500°|44.500°|", Tol(Dm(Math.PI / 4, 3, 4, Up:="45.5°", Lo:="-44.5°", Texts:="45°")))
+        Assert.Equal("45.00°||+0.500|-0.500|45.500°|44.500°|", Tol(Dm(Math.PI / 4, 7, 2, Up:="0.5", Lo:="0.5"), UseDisplay:=False))
+        Assert.Equal("45.00°||+0.500|-0.500|45.500°|44.500°|", Tol(Dm(Math.PI / 4, 3, 4, Up:="45.5°", Lo:="44.5°", Texts:="45°")))
         Assert.Equal("-", Tol(Angle, Filter:=2))
         Assert.Equal("-", Tol(Dm(Math.PI / 4, 3, 3, "H7", Texts:="45°")))
     End Sub
@@ -123,11 +124,14 @@ Public Class RulesTests
         Assert.False(A.AreaIntersects(New Area2D(0.99999995, 0, 2, 1)))     ' within the tolerance
         Assert.False(A.AreaIntersects(New Area2D(2, 2, 3, 3)))
         Assert.False(A.AreaIntersects(New SE_TolTabelle.MyRectangle(0, 0.5, 1, 0.5)))   ' a line has no area
+        ' A point's place along a line is measured from its start, whichever way the line runs.
+        Assert.Equal(0.6, New Point2D(4, 1).ParameterOfPointOnLineFromPointToPoint(New Point2D(10, 0), New Point2D(0, 2)), 9)
     End Sub
 
     ''' <summary>Option types the tool's own property classes do not have (double and enum: T5).</summary>
     Public Class MoreOptions
-        <Category("More"), DisplayName("Paths")> Public Property Paths As New List(Of String) From {"a"}
+        <Category("More"), DisplayName("Paths")> Public Property Paths As New List(Of String) From {"a", "b", "c"}
+        <Category("More"), DisplayName("Scale")> Public Property Scale As Single = 0.5F
         <Category("More"), DisplayName("Since")> Public Property Since As Date = #1/2/2003 4:05:06 AM#
     End Class
 
@@ -143,6 +147,7 @@ Public Class RulesTests
 
         M.Paths = New List(Of String) From {"x", "y"}
         M.Since = #12/31/2020 11:59:58 PM#
+        M.Scale = 2.25F
         O.SaveOptionsByObjectProperties(M, ClsOptions.OptionEntry.OptionScope.PrivateOption)
         Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
         ' Read on a later start (defaults created only where missing) and by ReadUserChanges.
@@ -151,6 +156,7 @@ Public Class RulesTests
             O.ReadOptionsByObjectProperties(R, ClsOptions.OptionEntry.OptionScope.PrivateOption, Start)
             Assert.Equal({"x", "y"}, R.Paths)
             Assert.Equal(#12/31/2020 11:59:58 PM#, R.Since)
+            Assert.Equal(2.25F, R.Scale)
         Next
     End Sub
 

@@ -258,7 +258,7 @@ Namespace Geometry
                 End If
             ElseIf (Ppart - Rpart >= 0.0) And _
                    (Qpart - Ppart >= 0.0) Then
-                Return (Rpart - Ppart) / TestCoord
+                Return (Ppart - Qpart) / TestCoord
             ElseIf Rpart - Ppart < 0.0 Then
                 Return -1.0
             Else
