@@ -5,8 +5,8 @@ Friend Class DimTolInfo
     Public Property DimValue As Double
     Public Property DimDisplayValue As String = ""
     Public Property TolClass As String = ""
-    Public Property UpperLimit As String = ""
-    Public Property LowerLimit As String = ""
+    Public Property UpperTolerance As String = ""
+    Public Property LowerTolerance As String = ""
     Public Property UpperDim As String = ""
     Public Property LowerDim As String = ""
 End Class
@@ -21,7 +21,7 @@ Friend Class DimTolList
 
     Public Sub Add(ByVal Info As DimTolInfo)
         Dim Key As String = String.Format(CultureInfo.InvariantCulture, "{0:000000.000000} {1} {2} {3}",
-                                          Info.DimValue, Info.TolClass, Info.UpperLimit, Info.LowerLimit)
+                                          Info.DimValue, Info.TolClass, Info.UpperTolerance, Info.LowerTolerance)
         If Not TolList.ContainsKey(Key) Then TolList.Add(Key, Info)
     End Sub
 End Class

@@ -58,10 +58,8 @@ Module SE_Dimensions
                                      ByVal DecTol As Integer, _
                                      ByVal DecLimit As Integer) As Boolean
 
-        Dim ErrMessage As String = ""
-        Dim ret As Boolean = GetDimTolStrings1(SEDim, DimFilter, ConvertMessage, DimValue, False, TolClass, UpperTolerance, LowerTolerance, _
-                                               UpperLimit, LowerLimit, DecValue, DecTol, DecLimit)
-        Return ret
+        Return GetDimTolStrings1(SEDim, DimFilter, ConvertMessage, DimValue, False, TolClass, UpperTolerance, LowerTolerance, _
+                                 UpperLimit, LowerLimit, DecValue, DecTol, DecLimit)
     End Function
 
     ''' <summary>
@@ -106,12 +104,10 @@ Module SE_Dimensions
                                      ByVal DecLimit As Integer) As Boolean
 
         Dim ErrMessage As String = ""
-        Dim ret As Boolean = GetDimTolStrings3(SEDim, DimFilter, ClassReadMode, ConvertMessage, DecValue, DecTol, _
-                                               DecLimit, DimValue, UseDisplayValue, _
-                                               False, TolClass, UpperTolerance, LowerTolerance, UpperLimit, LowerLimit, _
-                                               ErrMessage)
-
-        Return ret
+        Return GetDimTolStrings3(SEDim, DimFilter, ClassReadMode, ConvertMessage, DecValue, DecTol, _
+                                 DecLimit, DimValue, UseDisplayValue, _
+                                 False, TolClass, UpperTolerance, LowerTolerance, UpperLimit, LowerLimit, _
+                                 ErrMessage)
     End Function
 
     ''' <summary>
@@ -143,7 +139,7 @@ Module SE_Dimensions
         UpperLimit = ""
         Dim SEDisplayData As SolidEdgeFrameworkSupport.DisplayData = Nothing
         Dim SEDimStyle As SolidEdgeFrameworkSupport.DimStyle = Nothing
-        Dim tempMessage As String = ""
+        Dim FoundClass As String = ""
         DimValue = ""
         TolClass = ""
         Dim UpperDouble As Double
@@ -270,10 +266,8 @@ Module SE_Dimensions
         dDoc = Nothing
 
 
-        ' The plain numbers match the DimFilterSelection values: 1 is tolerances and classes, 2 is
-        ' only classes, 3 is only tolerances.
         Select Case DimFilter
-            Case 1
+            Case DimFilterSelection.TolerancesAndClasses
                 'Tolerance and class
                 If bAngular Then
                     'Angular. Only tolerance
@@ -284,9 +278,9 @@ Module SE_Dimensions
                         Return False
                     End If
                 Else
-                    bValueFilter = GetDimTolerances(SEDim, ClassReadMode, ReadUnitTolerances, BaseValue, tempMessage, UpperDouble, LowerDouble, UpperTolerance, LowerTolerance)
+                    bValueFilter = GetDimTolerances(SEDim, ClassReadMode, ReadUnitTolerances, BaseValue, FoundClass, UpperDouble, LowerDouble, UpperTolerance, LowerTolerance)
                 End If
-            Case 2
+            Case DimFilterSelection.OnlyClasses
                 'Only classes are needed, no tolerances nor nominal values
                 If bAngular Then
                     Return False
@@ -294,12 +288,12 @@ Module SE_Dimensions
                 ' Angular dimensions have already been dropped, so only linear dimensions with a
                 ' standard fit or a class display type are read here.
                 If SEDim.UseStandardLimitAndFitTolerance Or SEDim.DisplayType = DDTClassfit Or SEDim.DisplayType = DDTClassAndTolerance Then
-                    bValueFilter = GetDimTolerances(SEDim, ClassReadMode, ReadUnitTolerances, BaseValue, tempMessage, UpperDouble, LowerDouble, UpperTolerance, LowerTolerance)
+                    bValueFilter = GetDimTolerances(SEDim, ClassReadMode, ReadUnitTolerances, BaseValue, FoundClass, UpperDouble, LowerDouble, UpperTolerance, LowerTolerance)
                 Else
                     'No Classes, no output
                     Return False
                 End If
-            Case 3
+            Case DimFilterSelection.OnlyTolerances
                 'Only tolerances are needed, no classes or values
                 If SEDim.UseStandardLimitAndFitTolerance Or SEDim.DisplayType = DDTClassfit Or SEDim.DisplayType = DDTClassAndTolerance Then
                     'No Tolerance filter requested, no output
@@ -310,7 +304,7 @@ Module SE_Dimensions
                     bValueFilter = GetDimAngularTolerances(SEDim, ReadUnitTolerances, BaseValue, UpperDouble, LowerDouble, UpperTolerance, LowerTolerance)
                 Else
                     'Get Dimension, classes are not needed
-                    bValueFilter = GetDimTolerances(SEDim, ClassReadMode, ReadUnitTolerances, BaseValue, tempMessage, UpperDouble, LowerDouble, UpperTolerance, LowerTolerance)
+                    bValueFilter = GetDimTolerances(SEDim, ClassReadMode, ReadUnitTolerances, BaseValue, FoundClass, UpperDouble, LowerDouble, UpperTolerance, LowerTolerance)
                 End If
         End Select
 
@@ -328,7 +322,7 @@ Module SE_Dimensions
         'Report dimension Values
         If bValueFilter Then
             'Final report of the dimension
-            TolClass = tempMessage
+            TolClass = FoundClass
             ' Positive deviations get "+", and zero gets two spaces so it lines up with signed
             ' values. Negatives keep the "-" from formatting. With DecTol 3, 0.021 gives "+0.021"
             ' and 0 gives "  0.000".
@@ -361,7 +355,7 @@ Module SE_Dimensions
             'There are three possible error messages
             'Error, Code will update classes or tolerances
             '"Class or tolerance" / nominal value(Win tolerances)
-            TolClass = tempMessage
+            TolClass = FoundClass
             ' Both texts being "E" means no tolerance text could be read. Any other text means the
             ' numbers could not be parsed, and they are shown in the message as they were read.
             If TolClass = "" Then
@@ -410,10 +404,10 @@ Module SE_Dimensions
         TolClass = ""
         UpperTolText = ""
         LowerTolText = ""
-        Dim TempDouble As Double
+        Dim UpperDouble As Double
         Dim LowerDouble As Double
         Dim bFailed As Boolean
-        Dim bTestString As Boolean
+        Dim bParseFailed As Boolean
 
         Dim UpperTolString As String = ""
         Dim LowerTolString As String = ""
@@ -534,8 +528,8 @@ Module SE_Dimensions
         End If
 
         'Process the unit/character based tolerances. The return value is a nominal value including the tolerances
-        bTestString = ParseTolerances(UpperTolString, LowerTolString, TempDouble, LowerDouble)
-        If bTestString = False Then
+        bParseFailed = ParseTolerances(UpperTolString, LowerTolString, UpperDouble, LowerDouble)
+        If bParseFailed = False Then
             'Class found, tolerance also found, clear the text (for ReadTolOrHole)
             UpperTolText = ""
             LowerTolText = ""
@@ -545,38 +539,38 @@ Module SE_Dimensions
             (SEDim.UseStandardLimitAndFitTolerance = False And (SEDim.DisplayType = DDTClassAndTolerance Or SEDim.DisplayType = DDTClassfit)) Then
                 If SEDim.UseStandardLimitAndFitTolerance And SEDim.DisplayType = DDTClassAndTolerance Then
                     'This is an intereference fit
-                    If TempDouble > DimValue / 2 Then
-                        UpperTol = System.Math.Round(Math.Abs(TempDouble) - DimValue, 5)
+                    If UpperDouble > DimValue / 2 Then
+                        UpperTol = System.Math.Round(Math.Abs(UpperDouble) - DimValue, 5)
                         LowerTol = System.Math.Round(Math.Abs(LowerDouble) - DimValue, 5)
                     Else
-                        UpperTol = TempDouble
+                        UpperTol = UpperDouble
                         LowerTol = LowerDouble
                     End If
-                ElseIf SEDim.DisplayType = 11 And TempDouble > DimValue / 2 Then
+                ElseIf SEDim.DisplayType = DDTClassAndLimits And UpperDouble > DimValue / 2 Then
                     'Class and limits
-                    UpperTol = System.Math.Round(TempDouble - DimValue, 3)
+                    UpperTol = System.Math.Round(UpperDouble - DimValue, 3)
                     LowerTol = System.Math.Round(LowerDouble - DimValue, 3)
                 Else
                     'Class only or class and warning
-                    UpperTol = TempDouble
+                    UpperTol = UpperDouble
                     LowerTol = LowerDouble
                 End If
             Else
                 ' Manual tolerances carry no class, so any class text is cleared.
                 TolClass = ""
                 'No Tolerances or Limits available, nominal value is handled below
-                If SEDim.DisplayType = 4 Then
+                If SEDim.DisplayType = DDTLimits Then
                     ' Same limit test as for the class case. Values above half the nominal are
                     ' converted to deviations, rounded to 3 places.
-                    If TempDouble > DimValue / 2 Then
-                        UpperTol = System.Math.Round(TempDouble - DimValue, 3)
+                    If UpperDouble > DimValue / 2 Then
+                        UpperTol = System.Math.Round(UpperDouble - DimValue, 3)
                         LowerTol = System.Math.Round(LowerDouble - DimValue, 3)
                     Else
-                        UpperTol = TempDouble
+                        UpperTol = UpperDouble
                         LowerTol = LowerDouble
                     End If
                 Else
-                    UpperTol = TempDouble
+                    UpperTol = UpperDouble
                     LowerTol = LowerDouble
                 End If
             End If
@@ -586,7 +580,7 @@ Module SE_Dimensions
         End If
 
         'Normal return
-        Return Not bTestString
+        Return Not bParseFailed
     End Function
 
     ''' <summary>
@@ -604,9 +598,9 @@ Module SE_Dimensions
         'Syntax and arguments same as for GetDimTolerances
         UpperTolText = ""
         LowerTolText = ""
-        Dim TempDouble As Double
+        Dim UpperDouble As Double
         Dim LowerDouble As Double
-        Dim bTestString As Boolean
+        Dim bParseFailed As Boolean
 
         Dim UpperTolString As String = ""
         Dim LowerTolString As String = ""
@@ -683,28 +677,28 @@ Module SE_Dimensions
             End If
 
             'Process the unit/character based tolerances
-            bTestString = ParseTolerances(UpperTolString, LowerTolString, TempDouble, LowerDouble)
-            If bTestString = False Then
+            bParseFailed = ParseTolerances(UpperTolString, LowerTolString, UpperDouble, LowerDouble)
+            If bParseFailed = False Then
                 'Dimension with tolerances, no tolerances only or no limits only
                 If SEDim.DisplayType = DDTLimits Then
                     ' Angular limits use the same half-nominal test to decide whether the parsed
                     ' values are limits or deviations.
-                    If TempDouble > DimValue / 2 Then
-                        UpperTol = System.Math.Round(TempDouble - DimValue, 3)
+                    If UpperDouble > DimValue / 2 Then
+                        UpperTol = System.Math.Round(UpperDouble - DimValue, 3)
                         LowerTol = System.Math.Round(LowerDouble - DimValue, 3)
                     Else
-                        UpperTol = TempDouble
+                        UpperTol = UpperDouble
                         LowerTol = LowerDouble
                     End If
                 Else
                     'limits only or class and warning
-                    UpperTol = TempDouble
+                    UpperTol = UpperDouble
                     LowerTol = LowerDouble
                 End If
             End If
 
             'Normal return
-            Return Not bTestString
+            Return Not bParseFailed
         End If
     End Function
 
@@ -742,10 +736,10 @@ Module SE_Dimensions
             If s.Contains(",") Then
                 s = s.Replace(",", ".")
             End If
-            Dim ndb As Double
-            Dim ndb_success As Boolean = Double.TryParse(s, Globalization.NumberStyles.Number, CultureENGLISH, ndb)
-            If ndb_success = True Then
-                UpperValue = ndb
+            Dim ParsedValue As Double
+            Dim bParsed As Boolean = Double.TryParse(s, Globalization.NumberStyles.Number, CultureENGLISH, ParsedValue)
+            If bParsed = True Then
+                UpperValue = ParsedValue
             Else
                 UpperValue = 0
                 bUpperFailed = True
@@ -760,12 +754,12 @@ Module SE_Dimensions
             If s.Contains(",") Then
                 s = s.Replace(",", ".")
             End If
-            Dim ndb As Double
-            Dim ndb_success As Boolean = Double.TryParse(s, Globalization.NumberStyles.Number, CultureENGLISH, ndb)
+            Dim ParsedValue As Double
+            Dim bParsed As Boolean = Double.TryParse(s, Globalization.NumberStyles.Number, CultureENGLISH, ParsedValue)
             ' A failed upper parse also marks the lower one as failed. In that case both results
             ' come back as 0 or as the lower "-" value.
-            If bUpperFailed = False And ndb_success Then
-                LowerValue = ndb
+            If bUpperFailed = False And bParsed Then
+                LowerValue = ParsedValue
             Else
                 LowerValue = 0
                 bLowerFailed = True

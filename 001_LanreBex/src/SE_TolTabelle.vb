@@ -519,7 +519,7 @@ Module SE_TolTabelle
             Dim dtInfo As DimTolInfo = item.Value
             ' The tolerance and limit cells carry two lines joined by vbLf, upper value first.
             ' TextHalbe draws them at half the font size so that both fit into one row height.
-            ZeichneDatenZeile(TabAttributes, rowPosX, rowPosY, addPosX, dtInfo.DimDisplayValue & " " & dtInfo.TolClass, dtInfo.UpperLimit & vbLf & dtInfo.LowerLimit, _
+            ZeichneDatenZeile(TabAttributes, rowPosX, rowPosY, addPosX, dtInfo.DimDisplayValue & " " & dtInfo.TolClass, dtInfo.UpperTolerance & vbLf & dtInfo.LowerTolerance, _
                               dtInfo.UpperDim, dtInfo.LowerDim, dtInfo.UpperDim & vbLf & dtInfo.LowerDim, _Textboxes)
             dtInfo = Nothing
             rowPosY += addPosY
@@ -644,8 +644,8 @@ Module SE_TolTabelle
                         .DimValue = oDim.Value
                         .DimDisplayValue = sDimDisplayValue
                         .TolClass = PasMerkmal
-                        .UpperLimit = OAMerkmal
-                        .LowerLimit = UAMerkmal
+                        .UpperTolerance = OAMerkmal
+                        .LowerTolerance = UAMerkmal
                         .UpperDim = sDimUp
                         .LowerDim = sDimLow
                     End With
@@ -689,8 +689,8 @@ Module SE_TolTabelle
                                 .DimValue = oDim.Value
                                 .DimDisplayValue = sDimDisplayValue
                                 .TolClass = PasMerkmal
-                                .UpperLimit = OAMerkmal
-                                .LowerLimit = UAMerkmal
+                                .UpperTolerance = OAMerkmal
+                                .LowerTolerance = UAMerkmal
                                 .UpperDim = sDimUp
                                 .LowerDim = sDimLow
                             End With
@@ -788,7 +788,7 @@ Module SE_TolTabelle
         'wandelt internen SEWert (Meter) in String um
         Try
             ' If formatting fails, the raw internal value in meters is returned without a unit.
-            Return _UOMmm.FormatUnit(1, Value).ToString
+            Return _UOMmm.FormatUnit(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit, Value).ToString
         Catch ex As Exception
             Return Value.ToString
         End Try
@@ -798,10 +798,8 @@ Module SE_TolTabelle
     Public Function ParseLength(ByVal Text As String) As Double
         'wandelt string zurück in Meterwert
         Try
-            Dim Value As Double = 0
             ' If parsing fails, the Catch is left without a Return, so the function returns 0.
-            Value = CDbl(_UOMmm.ParseUnit(1, Text))
-            Return Value
+            Return CDbl(_UOMmm.ParseUnit(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit, Text))
         Catch ex As Exception
 
         End Try
@@ -915,14 +913,11 @@ Module SE_TolTabelle
         Dim startAY As Double
         Dim startBX As Double
         Dim startBY As Double
-        Dim result As Integer = 0
 
         lineA.GetStartPoint(startAX, startAY)
         lineB.GetStartPoint(startBX, startBY)
 
-        result = startAY.CompareTo(startBY)
-
-        Return result
+        Return startAY.CompareTo(startBY)
     End Function
 
     Private Function CompareVerticalList(ByVal lineA As SolidEdgeFrameworkSupport_VALRETIA.Line2d, ByVal lineB As SolidEdgeFrameworkSupport_VALRETIA.Line2d) As Integer
@@ -930,14 +925,11 @@ Module SE_TolTabelle
         Dim startAY As Double
         Dim startBX As Double
         Dim startBY As Double
-        Dim result As Integer = 0
 
         lineA.GetStartPoint(startAX, startAY)
         lineB.GetStartPoint(startBX, startBY)
 
-        result = startAX.CompareTo(startBX)
-
-        Return result
+        Return startAX.CompareTo(startBX)
     End Function
 
     Private Sub GetTableHeightWidth(ByVal properties As TolTableProperties, ByVal count As Double, ByRef height As Double, ByRef width As Double)
@@ -1143,11 +1135,11 @@ Module SE_TolTabelle
     ''' </summary>
     Private Function GetStartPosition(ByVal XIncrement As Boolean, ByVal rcCheck As MyRectangle, ByVal listRC As List(Of MyRectangle), ByVal maxWidth As Double, ByVal lineWidth As Double) As MyRectangle
         Dim found As Boolean = False
-        Dim abort As Boolean = True
+        Dim searching As Boolean = True
         Dim cut As Boolean = False
         Dim rcTest As New MyRectangle(rcCheck)
 
-        Do While abort
+        Do While searching
             found = False
 
             For Each rc As MyRectangle In listRC
@@ -1178,7 +1170,7 @@ Module SE_TolTabelle
 
             Next
             If Not found Then
-                abort = False
+                searching = False
             End If
         Loop
         ' After at least one shift, one line width of the gap is taken back. This happens only
@@ -1304,7 +1296,7 @@ Module SE_TolTabelle
     ''' cells are always centred.
     ''' </summary>
     Private Sub ZeichneDatenZeile(ByVal TabAttributes As TolTableProperties, ByVal XPos As Double, ByVal YPos As Double, _
-                    ByVal XPositiveDirection As Boolean, ByVal Passung As String, ByVal Toleranz As String, ByVal OAbm As String, ByVal UAbm As String, ByVal Grenz As String, ByVal oTextBoxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes)
+                    ByVal XPositiveDirection As Boolean, ByVal Passung As String, ByVal Toleranz As String, ByVal Hoechstmass As String, ByVal Mindestmass As String, ByVal Grenz As String, ByVal oTextBoxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes)
         Dim StartCol As Double = XPos    'Aktuelle Spalte relativ zum Ursprung
         Dim StartRow As Double = YPos    'Aktuelle Reihe relativ zum Ursprung
 
@@ -1334,16 +1326,16 @@ Module SE_TolTabelle
                         StartCol = XPos + .BreiteMass
                         TextHalbe(TabAttributes, oTextBoxes, StartCol, StartRow, Toleranz, .BreiteAbmass, .HAlignAbmass)
                         StartCol += .BreiteAbmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, OAbm, .BreiteHoechstmass, .HAlignHoechstmass)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Hoechstmass, .BreiteHoechstmass, .HAlignHoechstmass)
                         StartCol += .BreiteHoechstmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, UAbm, .BreiteMindestmass, .HAlignMindestmass)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Mindestmass, .BreiteMindestmass, .HAlignMindestmass)
 
                     Case TolTableProperties.TableForm.UpperLower
                         TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Passung, .BreiteMass, .HAlignMass)
                         StartCol = XPos + .BreiteMass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, OAbm, .BreiteHoechstmass, .HAlignHoechstmass)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Hoechstmass, .BreiteHoechstmass, .HAlignHoechstmass)
                         StartCol += .BreiteHoechstmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, UAbm, .BreiteMindestmass, .HAlignMindestmass)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Mindestmass, .BreiteMindestmass, .HAlignMindestmass)
 
                 End Select
             End With
@@ -1376,17 +1368,17 @@ Module SE_TolTabelle
                         StartCol = XPos - .BreiteAbmass - .BreiteHoechstmass - .BreiteMindestmass
                         TextHalbe(TabAttributes, oTextBoxes, StartCol, StartRow, Toleranz, .BreiteAbmass, .HAlignAbmass)
                         StartCol = XPos - .BreiteHoechstmass - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, OAbm, .BreiteHoechstmass, .HAlignHoechstmass)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Hoechstmass, .BreiteHoechstmass, .HAlignHoechstmass)
                         StartCol = XPos - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, UAbm, .BreiteMindestmass, .HAlignMindestmass)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Mindestmass, .BreiteMindestmass, .HAlignMindestmass)
 
                     Case TolTableProperties.TableForm.UpperLower
                         StartCol = XPos - .BreiteMass - .BreiteHoechstmass - .BreiteMindestmass
                         TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Passung, .BreiteMass, .HAlignMass)
                         StartCol = XPos - .BreiteHoechstmass - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, OAbm, .BreiteHoechstmass, .HAlignHoechstmass)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Hoechstmass, .BreiteHoechstmass, .HAlignHoechstmass)
                         StartCol = XPos - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, UAbm, .BreiteMindestmass, .HAlignMindestmass)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, Mindestmass, .BreiteMindestmass, .HAlignMindestmass)
 
                 End Select
             End With

@@ -56,7 +56,7 @@ Public Class PBUAddin
         m_application = DirectCast(Application, SolidEdgeFramework_VALRETIA.Application)
         Dim myMajorVersion As Integer
         Dim sver As String = m_application.Version
-        Dim strs() As String = sver.Split(New [Char]() {"."c})
+        Dim strs() As String = sver.Split(New Char() {"."c})
         Try
             ' A first part that is not an integer leaves myMajorVersion at 0 and the exception is
             ' dropped; for example "12.3" gives 12.
@@ -271,8 +271,7 @@ Public Class PBUAddin
         logConfigLocation = Path.Combine(assemblyLocation, "SEToolsAddinLogConfig.xml")
 
         If File.Exists(logConfigLocation) Then
-            Dim logConfigFileInfo = New FileInfo(logConfigLocation)
-            XmlConfigurator.Configure(logConfigFileInfo)
+            XmlConfigurator.Configure(New FileInfo(logConfigLocation))
 
             'If the logging config is not setup properly the repository will not be configured.
             If LogManager.GetRepository().Configured = False Then
@@ -292,7 +291,7 @@ Public Class PBUAddin
 
         ' The resource name is "<namespace>.log4netConfig.xml". GetManifestResourceStream returns
         ' Nothing if no resource has that exact name.
-        Dim embeddedStrm = asm.GetManifestResourceStream(Convert.ToString(assemblyNamespace) + Convert.ToString(".") + configFileName)
+        Dim embeddedStrm = asm.GetManifestResourceStream(assemblyNamespace + "." + configFileName)
 
         XmlConfigurator.Configure(embeddedStrm)
         embeddedStrm.Close()

@@ -208,7 +208,7 @@ Class SEAddinTools
 
     Friend Function SetEnabled(ByVal Enable As Boolean, ByVal ToolShortName As String, ByVal ToolVersion As Integer, ByVal CurrentSEVersion As Integer) As Boolean
         Dim _ConfigMach As ConfigFile = New ConfigFile()
-        Dim RegString As [String]
+        Dim RegString As String
         Dim _Enable As Boolean = False
         Dim ThisVersion As Integer
         If ToolVersion <= 0 Then
@@ -574,12 +574,12 @@ Class SEAddinTools
         End Try
 
         For Each tipe As System.Type In types
-            Dim myinstance As System.Type = assembly.GetType(tipe.FullName)
+            Dim toolType As System.Type = assembly.GetType(tipe.FullName)
             ' Types are matched by simple name only, in any namespace. If several exported
             ' types share the name, the last one created wins.
             If tipe.Name = VALRETIA_TOOL_INTERFACE_NAME Then
                 Try
-                    ToolInfoObject = Activator.CreateInstance(myinstance)
+                    ToolInfoObject = Activator.CreateInstance(toolType)
                     ' AssName is the module file name. The duplicate check in ReadTools
                     ' compares it across folders.
                     AssName = assembly.ManifestModule.Name
@@ -590,7 +590,7 @@ Class SEAddinTools
                 End Try
             ElseIf tipe.Name = VALRETIA_TOOL_COMMAND_INTERFACE_NAME Then
                 Try
-                    ToolObject = Activator.CreateInstance(myinstance)
+                    ToolObject = Activator.CreateInstance(toolType)
                 Catch ex As Exception
                     logger.Error("Error loading Tool:" & vbNewLine & thisFile & vbNewLine & ex.Message)
                     MsgBox("Error loading Tool:" & vbNewLine & thisFile & vbNewLine & ex.Message)

@@ -85,7 +85,7 @@ Friend Class cEnvironmentInfos
                                 ' Drawing, group 2, position 3. Missing numbers default to 1 and
                                 ' an empty name becomes Unknown. Non-numeric parts or an index
                                 ' past the Groups list skip the command silently.
-                                grs = m_AddinTools.Values(toolidx).Groups(CommandIndex).Split(New [Char]() {":"c})
+                                grs = m_AddinTools.Values(toolidx).Groups(CommandIndex).Split(New Char() {":"c})
                                 If (grs.Length > 1) Then
                                     GroupIdx = CType(grs(1), Integer)
                                 Else : GroupIdx = 1

@@ -17,7 +17,7 @@ Namespace Geometry
         ''' Shared by every Area2D instance, so setting CompTolerance anywhere changes all area
         ''' comparisons, including operator =.
         ''' </summary>
-        Private Shared _CompTolerance As Double = 0.0000001
+        Private Shared _CompTolerance As Double = GeometryConstants.DEF_TOL
 
         Public Sub New()
 
@@ -68,7 +68,7 @@ Namespace Geometry
                 ' Zero restores the default tolerance, and a negative value is used as its
                 ' absolute value.
                 If value = 0.0 Then
-                    _CompTolerance = 0.0000001
+                    _CompTolerance = GeometryConstants.DEF_TOL
                 Else
                     _CompTolerance = Math.Abs(value)
                 End If

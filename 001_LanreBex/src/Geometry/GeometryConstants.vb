@@ -14,8 +14,7 @@ Namespace Geometry
         End Enum
 
         ''' <summary>
-        ''' Point2D and Area2D repeat this value as literals, so changing it leaves their defaults
-        ''' alone.
+        ''' The default comparison tolerance of Point2D and Area2D.
         ''' </summary>
         Public Const DEF_TOL As Double = 0.0000001 '1E-07
     End Class

@@ -11,7 +11,7 @@ Namespace Geometry
         ''' Shared by all Point2D instances; used by operator =, LineAngle and the line and circle
         ''' position tests.
         ''' </summary>
-        Private Shared _CompTolerance As Double = 0.0000001
+        Private Shared _CompTolerance As Double = DEF_TOL
 
 #Region " Point2D Constructors "
         Public Sub New()
@@ -43,7 +43,7 @@ Namespace Geometry
             End Get
             Set(ByVal value As Double)
                 If value = 0.0 Then
-                    _CompTolerance = 0.0000001
+                    _CompTolerance = DEF_TOL
                 Else
                     _CompTolerance = Math.Abs(value)
                 End If
@@ -144,14 +144,13 @@ Namespace Geometry
         End Function
 
         Public Function DistanceBetweenPoints(ByRef b As Point2D) As Double
-            Dim c1, c2, Distance As Double
+            Dim c1, c2 As Double
 
             c1 = Me.x - b.x
             c1 = c1 * c1
             c2 = Me.y - b.y
             c2 = c2 * c2
-            Distance = Math.Sqrt(c1 + c2)
-            DistanceBetweenPoints = Distance
+            DistanceBetweenPoints = Math.Sqrt(c1 + c2)
         End Function
 
         ''' <summary>
