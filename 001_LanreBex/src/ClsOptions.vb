@@ -669,9 +669,8 @@ Friend Class ClsOptions
         ElseIf t.IsEnum Then
 
             ' Enums are stored as their underlying integer value, not as the member name.
-            Dim myenum As Integer = CInt(Value)
             ' store enums as integer numbers
-            TheProfile.SetValue(ProfileSect, ProfileEntry, myenum)
+            TheProfile.SetValue(ProfileSect, ProfileEntry, CInt(Value))
 
         Else
 

@@ -33,13 +33,13 @@ Class Command1Steps
                     If SaveLocation = PasTabSaveLocation.NotFound Then  'First time
                         ' On first use the corrected defaults are written back into the options
                         ' instead of into the drawing. Separate copies keep the options from
-                        ' sharing an instance with _TabAttributes.
-                        _TabAttributes = TCInfo.Parent.Options.TolTableAttributes.ShallowCopy()
-                        CorrectColWiths(_TabAttributes)
-                        CorrectRowHeight(_TabAttributes)
-                        TCInfo.Parent.Options.TolTableAttributes = _TabAttributes.ShallowCopy()
+                        ' sharing an instance with TabAttributes.
+                        TabAttributes = TCInfo.Parent.Options.TolTableAttributes.ShallowCopy()
+                        CorrectColWiths(TabAttributes)
+                        CorrectRowHeight(TabAttributes)
+                        TCInfo.Parent.Options.TolTableAttributes = TabAttributes.ShallowCopy()
                     Else
-                        _TabAttributes = SavedPTableProperties.ShallowCopy()
+                        TabAttributes = SavedPTableProperties.ShallowCopy()
                     End If
 
                 Else

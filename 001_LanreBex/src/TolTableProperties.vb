@@ -142,8 +142,7 @@ Public Class TolTableProperties
             ' A failed parse gives Nothing instead of an exception, so callers cannot tell bad
             ' data from absent data.
             Try
-                Dim NewClass As TolTableProperties = FromXmlString(SString)
-                Return NewClass
+                Return FromXmlString(SString)
             Catch ex As Exception
                 Return Nothing
             End Try
@@ -170,8 +169,7 @@ Public Class TolTableProperties
 
         ' If serialization fails, ToXmlString shows a message box and returns Nothing, and
         ' that value is then written as is.
-        Dim SString As String = NewTabAttributes.ToXmlString
-        seAttr.SetAttributeByName(DftSheet, ATTR_NAME_TOL_TAB, SString)
+        seAttr.SetAttributeByName(DftSheet, ATTR_NAME_TOL_TAB, NewTabAttributes.ToXmlString)
     End Sub
 
     Public Shared Sub ClearPasTabAttributes(ByVal DftSheet As Sheet)

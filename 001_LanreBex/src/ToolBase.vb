@@ -309,19 +309,19 @@ Module ToolBase
     ''' C:\x\Bin\Languages.
     ''' </summary>
     Friend Function GetLanguageSource(ByVal Startpath As String) As String
-        Dim method As String = ""
+        Dim LanguagePath As String = ""
         Dim BasePath As DirectoryInfo
 
         BasePath = New DirectoryInfo(Startpath)
         If BasePath.Name.ToLower = "tools" Then 'Debug Path
-            method = BasePath.Parent.FullName
+            LanguagePath = BasePath.Parent.FullName
         Else
-            method = BasePath.FullName
+            LanguagePath = BasePath.FullName
         End If
-        method += "\Languages"
+        LanguagePath += "\Languages"
 
         BasePath = Nothing
-        Return method
+        Return LanguagePath
 
     End Function
 
@@ -351,11 +351,11 @@ Module ToolBase
     ''' The parameter is ByVal, so setting it to Nothing clears only the local copy. The caller's
     ''' variable still refers to the object.
     ''' </summary>
-    Friend Sub ReleaseCOM(ByVal this As Object)
+    Friend Sub ReleaseCOM(ByVal ThisObject As Object)
 
-        If this IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(this) Then
-            Runtime.InteropServices.Marshal.ReleaseComObject(this)
-            this = Nothing
+        If ThisObject IsNot Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(ThisObject) Then
+            Runtime.InteropServices.Marshal.ReleaseComObject(ThisObject)
+            ThisObject = Nothing
         End If
 
     End Sub

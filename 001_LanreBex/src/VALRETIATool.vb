@@ -430,17 +430,17 @@ Public Class VALRETIATool
     ''' Same codes as in VALRETIAToolInfo, but the caption uses the short name.
     ''' </summary>
     Private Sub ShowLangFileError(ByVal RC As Integer, ByVal Tip As String, ByRef FoundError As Boolean)
-        Dim m_Error As String = ""
+        Dim ErrMsg As String = ""
 
         If RC <> 0 Then
             If RC = 1 Then
-                m_Error = "Key: " & Tip & " not found"
+                ErrMsg = "Key: " & Tip & " not found"
             ElseIf RC = 2 Then
-                m_Error = "Substitute error: " & Tip
+                ErrMsg = "Substitute error: " & Tip
             ElseIf RC = 3 Then
-                m_Error = "Value error: " & Tip
+                ErrMsg = "Value error: " & Tip
             End If
-            MsgBox(m_Error, MsgBoxStyle.Exclamation, MY_SHORT_NAME)
+            MsgBox(ErrMsg, MsgBoxStyle.Exclamation, MY_SHORT_NAME)
             FoundError = True
         End If
 
