@@ -27,10 +27,10 @@ Partial Public Class frmMain
     ''' <remarks></remarks>
     Private Sub InitializeForm(ByVal TCInfo As ToolCommandInfo)
 
-        Dim b() As String
-        Dim b_te() As String
+        Dim DecimalCaptions() As String
+        Dim AlignCaptions() As String
 
-        Dim myPrettyString As ClsToolCommands = Me.MyTCommandInfo.Parent
+        Dim myParent As ClsToolCommands = Me.MyTCommandInfo.Parent
 
         ' set start values for commandline
         Me.TBBAllDims.Pushed = False
@@ -48,20 +48,20 @@ Partial Public Class frmMain
         End Select
 
         ' create tooltip texts dynamic to enable translation
-        Me.TBBAllDims.ToolTipText = myPrettyString.NLS.GetNLString("FormMain.ToolBarBtnTolLimTT")            'All dims ("tol & limits")
-        Me.TBBTolDims.ToolTipText = myPrettyString.NLS.GetNLString("FormMain.ToolBarBtnTolTT")              'Tol ("tolerance dims only")
-        Me.TBBLimitDims.ToolTipText = myPrettyString.NLS.GetNLString("FormMain.ToolBarBtnLimTT")            'Lim ("limit dims only")
-        Me.TBBDelete.ToolTipText = myPrettyString.NLS.GetNLString("FormMain.ToolBarBtnDeleteTT")            'Remove DimTable
-        Me.TBBRefresh.ToolTipText = myPrettyString.NLS.GetNLString("FormMain.ToolBarBtnRefreshTT")          'Update Info
-        Me.TBBSaveBackground.ToolTipText = myPrettyString.NLS.GetNLString("FormMain.ToolBarBtnToBkgTT")     'Save current settings to background
-        Me.TBBSaveUser.ToolTipText = myPrettyString.NLS.GetNLString("FormMain.ToolBarBtnToUserTT")          'Save for current user
+        Me.TBBAllDims.ToolTipText = myParent.NLS.GetNLString("FormMain.ToolBarBtnTolLimTT")            'All dims ("tol & limits")
+        Me.TBBTolDims.ToolTipText = myParent.NLS.GetNLString("FormMain.ToolBarBtnTolTT")              'Tol ("tolerance dims only")
+        Me.TBBLimitDims.ToolTipText = myParent.NLS.GetNLString("FormMain.ToolBarBtnLimTT")            'Lim ("limit dims only")
+        Me.TBBDelete.ToolTipText = myParent.NLS.GetNLString("FormMain.ToolBarBtnDeleteTT")            'Remove DimTable
+        Me.TBBRefresh.ToolTipText = myParent.NLS.GetNLString("FormMain.ToolBarBtnRefreshTT")          'Update Info
+        Me.TBBSaveBackground.ToolTipText = myParent.NLS.GetNLString("FormMain.ToolBarBtnToBkgTT")     'Save current settings to background
+        Me.TBBSaveUser.ToolTipText = myParent.NLS.GetNLString("FormMain.ToolBarBtnToUserTT")          'Save for current user
 
         ' clean up combobox
         Me.CboColMode.Items.Clear()
         ' The list is cleared and refilled on every call, unlike the other combos, so its captions
         ' always reflect the current translation.
         For i As Integer = 0 To 4
-            Me.CboColMode.Items.Add(myPrettyString.NLS.GetNLString("FormMain.ToolBarDD" & (i + 1).ToString))
+            Me.CboColMode.Items.Add(myParent.NLS.GetNLString("FormMain.ToolBarDD" & (i + 1).ToString))
         Next
 
         ' This runs before CboColMode gets its selection at the end of this method, so Label5
@@ -69,11 +69,11 @@ Partial Public Class frmMain
         Me.UpdateFormPictures()
 
         ' tab 1
-        Me.TabControl1.TabPages(0).Text = myPrettyString.NLS.GetNLString("FormMainTab1.TabText")                              '1. Insert Point
-        Me.RadioBottomLeft.Text = myPrettyString.NLS.GetNLString("FormMainTab1.CheckInsertPoint")              '1. Insert Point
-        Me.RadioTopLeft.Text = myPrettyString.NLS.GetNLString("FormMainTab1.CheckInsertPoint")                 '1. Insert Point
-        Me.RadioTopRight.Text = myPrettyString.NLS.GetNLString("FormMainTab1.CheckInsertPoint")                '1. Insert Point
-        Me.RadioBottomRight.Text = myPrettyString.NLS.GetNLString("FormMainTab1.CheckInsertPoint")             '1. Insert Point
+        Me.TabControl1.TabPages(0).Text = myParent.NLS.GetNLString("FormMainTab1.TabText")                              '1. Insert Point
+        Me.RadioBottomLeft.Text = myParent.NLS.GetNLString("FormMainTab1.CheckInsertPoint")              '1. Insert Point
+        Me.RadioTopLeft.Text = myParent.NLS.GetNLString("FormMainTab1.CheckInsertPoint")                 '1. Insert Point
+        Me.RadioTopRight.Text = myParent.NLS.GetNLString("FormMainTab1.CheckInsertPoint")                '1. Insert Point
+        Me.RadioBottomRight.Text = myParent.NLS.GetNLString("FormMainTab1.CheckInsertPoint")             '1. Insert Point
         ' Undefined, or any value that is not a corner, falls back to TopLeft, and that value is
         ' written back into the attributes.
         Select Case Me.FormTabAttributes.SelectPos
@@ -91,7 +91,7 @@ Partial Public Class frmMain
         End Select
 
         Me.CheckBoxAutoDock.Checked = Me.FormTabAttributes.AutoAlign
-        Me.CheckBoxAutoDock.Text = myPrettyString.NLS.GetNLString("FormMainTab1.AutoDock")                ' "Autoalign dimensions"
+        Me.CheckBoxAutoDock.Text = myParent.NLS.GetNLString("FormMainTab1.AutoDock")                ' "Autoalign dimensions"
 
         ' This call is needed because setting Checked to False on an already unchecked box raises
         ' no CheckedChanged, so the handler would never enable the margin boxes.
@@ -101,11 +101,11 @@ Partial Public Class frmMain
         End If
 
         ' tab 2
-        Me.TabControl1.TabPages(1).Text = myPrettyString.NLS.GetNLString("FormMainTab2.TabText")            ' 2. Table
-        Me.Label2.Text = myPrettyString.NLS.GetNLString("FormMainTab2.Font")
-        Me.Label3.Text = myPrettyString.NLS.GetNLString("FormMainTab2.FontHeight")
-        Me.Label6.Text = myPrettyString.NLS.GetNLString("FormMainTab2.LineWidth")
-        Me.GroupBox1.Text = myPrettyString.NLS.GetNLString("FormMainTab2.GroupTable") 'Table
+        Me.TabControl1.TabPages(1).Text = myParent.NLS.GetNLString("FormMainTab2.TabText")            ' 2. Table
+        Me.Label2.Text = myParent.NLS.GetNLString("FormMainTab2.Font")
+        Me.Label3.Text = myParent.NLS.GetNLString("FormMainTab2.FontHeight")
+        Me.Label6.Text = myParent.NLS.GetNLString("FormMainTab2.LineWidth")
+        Me.GroupBox1.Text = myParent.NLS.GetNLString("FormMainTab2.GroupTable") 'Table
 
         ' Installed fonts are read only on the first call. Later calls keep the existing list.
         If Me.cboFont.Items.Count <= 0 Then
@@ -113,12 +113,9 @@ Partial Public Class frmMain
 
 
             Dim objInstalledFonts As New System.Drawing.Text.InstalledFontCollection
-            Dim afont() As FontFamily
 
-            afont = objInstalledFonts.Families
-
-            For Each dafont As FontFamily In afont
-                Me.cboFont.Items.Add(dafont.Name)
+            For Each Family As FontFamily In objInstalledFonts.Families
+                Me.cboFont.Items.Add(Family.Name)
             Next
         End If
         Me.cboFont.Text = Me.FormTabAttributes.Schriftart
@@ -130,22 +127,22 @@ Partial Public Class frmMain
         ' disagree.
         Me.RadioHeaderTop.Checked = Me.FormTabAttributes.ColumnHeaderAtTop
         Me.RadioHeaderBottom.Checked = Not (Me.RadioHeaderTop.Checked)
-        Me.RadioHeaderTop.Text = myPrettyString.NLS.GetNLString("FormMainTab2.RadioTop")                 '"Top"
-        Me.RadioHeaderBottom.Text = myPrettyString.NLS.GetNLString("FormMainTab2.RadioBottom")           '"Bottom"
-        Me.GroupHeaderPosition.Text = myPrettyString.NLS.GetNLString("FormMainTab2.GroupHeaderPosition")    '"Header Position"
+        Me.RadioHeaderTop.Text = myParent.NLS.GetNLString("FormMainTab2.RadioTop")                 '"Top"
+        Me.RadioHeaderBottom.Text = myParent.NLS.GetNLString("FormMainTab2.RadioBottom")           '"Bottom"
+        Me.GroupHeaderPosition.Text = myParent.NLS.GetNLString("FormMainTab2.GroupHeaderPosition")    '"Header Position"
 
         ' tab 3
-        Me.TabControl1.TabPages(2).Text = myPrettyString.NLS.GetNLString("FormMainTab3.TabText") '"3. Columns"
-        Me.LblCol1.Text = myPrettyString.NLS.GetNLString("FormMainTab3.ColClass")               '"Class"
-        Me.LblCol2.Text = myPrettyString.NLS.GetNLString("FormMainTab3.ColTolerance")           '"Tolerance"
-        Me.LblCol3.Text = myPrettyString.NLS.GetNLString("FormMainTab3.ColMax")                 '"Upper"
-        Me.LblCol4.Text = myPrettyString.NLS.GetNLString("FormMainTab3.ColMin")                 '"Lower"
-        Me.LblCol5.Text = myPrettyString.NLS.GetNLString("FormMainTab3.ColLimits")              '"Limit dims"
+        Me.TabControl1.TabPages(2).Text = myParent.NLS.GetNLString("FormMainTab3.TabText") '"3. Columns"
+        Me.LblCol1.Text = myParent.NLS.GetNLString("FormMainTab3.ColClass")               '"Class"
+        Me.LblCol2.Text = myParent.NLS.GetNLString("FormMainTab3.ColTolerance")           '"Tolerance"
+        Me.LblCol3.Text = myParent.NLS.GetNLString("FormMainTab3.ColMax")                 '"Upper"
+        Me.LblCol4.Text = myParent.NLS.GetNLString("FormMainTab3.ColMin")                 '"Lower"
+        Me.LblCol5.Text = myParent.NLS.GetNLString("FormMainTab3.ColLimits")              '"Limit dims"
 
-        Me.LblWidth.Text = myPrettyString.NLS.GetNLString("FormMainTab3.ColWidth")              '"Width"
-        Me.LblAlign.Text = myPrettyString.NLS.GetNLString("FormMainTab3.ColAlign")              '"Alignment"
-        Me.lblDecimals.Text = myPrettyString.NLS.GetNLString("FormMainTab3.ColDecimals")        '"Decimals"
-        Me.CheckBoxSortDirection.Text = myPrettyString.NLS.GetNLString("FormMainTab3.CheckBoxSortAscending") '"Sort ascending"
+        Me.LblWidth.Text = myParent.NLS.GetNLString("FormMainTab3.ColWidth")              '"Width"
+        Me.LblAlign.Text = myParent.NLS.GetNLString("FormMainTab3.ColAlign")              '"Alignment"
+        Me.lblDecimals.Text = myParent.NLS.GetNLString("FormMainTab3.ColDecimals")        '"Decimals"
+        Me.CheckBoxSortDirection.Text = myParent.NLS.GetNLString("FormMainTab3.CheckBoxSortAscending") '"Sort ascending"
         Me.CheckBoxSortDirection.Checked = FormTabAttributes.SortAscending
 
         Me.ChkUseSEDispValue.Text = Me.MyTCommandInfo.Parent.NLS.GetNLString("FormMainTab3.UseSEDisplayValue")
@@ -154,37 +151,37 @@ Partial Public Class frmMain
         ' The order of the slots matters, not the order of the assignments. Index 0 is left, 1 is
         ' centre and 2 is right, because the HAlign values are used directly as SelectedIndex and
         ' must be 0 to 2.
-        b_te = New String(2) {}
-        b_te(0) = Me.MyTCommandInfo.Parent.NLS.GetNLString("FormMainTab3.ColAlignLeft")
-        b_te(2) = Me.MyTCommandInfo.Parent.NLS.GetNLString("FormMainTab3.ColAlignRight")
-        b_te(1) = Me.MyTCommandInfo.Parent.NLS.GetNLString("FormMainTab3.ColAlignCenter")
+        AlignCaptions = New String(2) {}
+        AlignCaptions(0) = Me.MyTCommandInfo.Parent.NLS.GetNLString("FormMainTab3.ColAlignLeft")
+        AlignCaptions(2) = Me.MyTCommandInfo.Parent.NLS.GetNLString("FormMainTab3.ColAlignRight")
+        AlignCaptions(1) = Me.MyTCommandInfo.Parent.NLS.GetNLString("FormMainTab3.ColAlignCenter")
 
-        AddComboBoxItems(CboAlign1, b_te)
+        AddComboBoxItems(CboAlign1, AlignCaptions)
         CboAlign1.SelectedIndex = Me.FormTabAttributes.HAlignMass
-        AddComboBoxItems(CboAlign2, b_te)
+        AddComboBoxItems(CboAlign2, AlignCaptions)
         CboAlign2.SelectedIndex = Me.FormTabAttributes.HAlignAbmass
-        AddComboBoxItems(CboAlign3, b_te)
+        AddComboBoxItems(CboAlign3, AlignCaptions)
         CboAlign3.SelectedIndex = Me.FormTabAttributes.HAlignHoechstmass
-        AddComboBoxItems(CboAlign4, b_te)
+        AddComboBoxItems(CboAlign4, AlignCaptions)
         CboAlign4.SelectedIndex = Me.FormTabAttributes.HAlignMindestmass
-        AddComboBoxItems(CboAlign5, b_te)
+        AddComboBoxItems(CboAlign5, AlignCaptions)
         CboAlign5.SelectedIndex = Me.FormTabAttributes.HAlignGrenzmass
 
         ' The list index is the number of decimals, from "1" meaning none up to seven places.
         ' RundenMass, RundenToleranz and RundenGrenze must stay within 0 to 7, or setting
         ' SelectedIndex throws. The comma is part of the caption and does not follow the current
         ' culture.
-        b = {"1", "0,1", "0,12", "0,123", "0,1234", "0,12345", "0,123456", "0,1234567"}
+        DecimalCaptions = {"1", "0,1", "0,12", "0,123", "0,1234", "0,12345", "0,123456", "0,1234567"}
         Me.CboDecimalsValue.Width = 100
-        AddComboBoxItems(Me.CboDecimalsValue, b)
+        AddComboBoxItems(Me.CboDecimalsValue, DecimalCaptions)
         Me.CboDecimalsValue.SelectedIndex = Me.FormTabAttributes.RundenMass
 
         Me.CboDecimalsTol.Width = 100
-        AddComboBoxItems(Me.CboDecimalsTol, b)
+        AddComboBoxItems(Me.CboDecimalsTol, DecimalCaptions)
         Me.CboDecimalsTol.SelectedIndex = Me.FormTabAttributes.RundenToleranz
 
         Me.CboDecimalsUpper.Width = 100
-        AddComboBoxItems(Me.CboDecimalsUpper, b)
+        AddComboBoxItems(Me.CboDecimalsUpper, DecimalCaptions)
         Me.CboDecimalsUpper.SelectedIndex = Me.FormTabAttributes.RundenGrenze
 
         Me.TxtDecimalsLower.Width = 100
@@ -195,8 +192,8 @@ Partial Public Class frmMain
         Me.TxtDecimalsLower.Text = Me.CboDecimalsUpper.Text
         Me.TxtDecimalsLimits.Text = Me.CboDecimalsUpper.Text
 
-        Me.ButtonOK.Text = myPrettyString.NLS.GetNLString("FormMain.ButtonOK")
-        Me.ButtonAbort.Text = myPrettyString.NLS.GetNLString("FormMain.ButtonAbort")
+        Me.ButtonOK.Text = myParent.NLS.GetNLString("FormMain.ButtonOK")
+        Me.ButtonAbort.Text = myParent.NLS.GetNLString("FormMain.ButtonAbort")
 
 
         ' Die Werte formatiert im Textfeld darstellen
@@ -229,7 +226,7 @@ Partial Public Class frmMain
         Me.CboColMode.SelectedIndex = Me.FormTabAttributes.TabellenForm
 
 
-        myPrettyString = Nothing
+        myParent = Nothing
 
         'Show information of Draft document
         LblSheetInfo.Text = SE_TolTabelle.GetDraftInfo(MyTCommandInfo)

@@ -341,7 +341,7 @@ Partial Public Class frmMain
 #Region "TextBOX-Activities"
 
 #Region "Checking"
-    Private Sub TextBoxT1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxBottomL.Leave
+    Private Sub TextBoxBottomL_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxBottomL.Leave
         ' Modified is set only by user edits and cleared when Text is set in code, so unchanged
         ' boxes are not checked again on leave.
         If TextBoxBottomL.Modified Then
@@ -358,12 +358,12 @@ Partial Public Class frmMain
         If TypeOf sender Is TextBox Then
 
             Dim TBSender As TextBox = CType(sender, TextBox)
-            If (e.KeyValue = 13 Or e.KeyValue = 9) Then TBSender.Focus()
+            If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then TBSender.Focus()
         End If
 
     End Sub
 
-    Private Sub TextBoxT2_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxLeftB.Leave
+    Private Sub TextBoxLeftB_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxLeftB.Leave
         If TextBoxLeftB.Modified Then
 
 
@@ -372,42 +372,42 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub TextBoxT3_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxLeftT.Leave
+    Private Sub TextBoxLeftT_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxLeftT.Leave
         If TextBoxLeftT.Modified Then
             CheckTextBox(TextBoxLeftT, FormTabAttributes.LeftT)
         End If
 
     End Sub
 
-    Private Sub TextBoxT4_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxTopL.Leave
+    Private Sub TextBoxTopL_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxTopL.Leave
         If TextBoxTopL.Modified Then
             CheckTextBox(TextBoxTopL, FormTabAttributes.TopL)
         End If
 
     End Sub
 
-    Private Sub TextBoxT5_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxTopR.Leave
+    Private Sub TextBoxTopR_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxTopR.Leave
         If TextBoxTopR.Modified Then
             CheckTextBox(TextBoxTopR, FormTabAttributes.TopR)
         End If
 
     End Sub
 
-    Private Sub TextBoxT6_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxRightT.Leave
+    Private Sub TextBoxRightT_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxRightT.Leave
         If TextBoxRightT.Modified Then
             CheckTextBox(TextBoxRightT, FormTabAttributes.RightT)
         End If
 
     End Sub
 
-    Private Sub TextBoxT7_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxRightB.Leave
+    Private Sub TextBoxRightB_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxRightB.Leave
         If TextBoxRightB.Modified Then
             CheckTextBox(TextBoxRightB, FormTabAttributes.RightB)
         End If
 
     End Sub
 
-    Private Sub TextBoxT8_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxBottomR.Leave
+    Private Sub TextBoxBottomR_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxBottomR.Leave
         If TextBoxBottomR.Modified Then
             CheckTextBox(TextBoxBottomR, FormTabAttributes.BottomR)
         End If
@@ -423,7 +423,7 @@ Partial Public Class frmMain
     Private Sub TextBoxTextHeight_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBoxTextHeight.KeyDown
         ' Enter (13) and Tab (9) move focus through the text page: text height, line width, font
         ' and back to text height.
-        If (e.KeyValue = 13 Or e.KeyValue = 9) Then cboLineWidth.Focus()
+        If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then cboLineWidth.Focus()
     End Sub
 
     Private Sub TextBoxColumn1_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxColumn1.Leave
@@ -434,7 +434,7 @@ Partial Public Class frmMain
         End If
     End Sub
     Private Sub TextBoxColumn1_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBoxColumn1.KeyDown
-        If (e.KeyValue = 13 Or e.KeyValue = 9) Then TextBoxColumn2.Focus()
+        If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then TextBoxColumn2.Focus()
     End Sub
 
     Private Sub TextBoxColumn2_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxColumn2.Leave
@@ -443,7 +443,7 @@ Partial Public Class frmMain
         End If
     End Sub
     Private Sub TextBoxColumn2_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBoxColumn2.KeyDown
-        If (e.KeyValue = 13 Or e.KeyValue = 9) Then TextBoxColumn3.Focus()
+        If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then TextBoxColumn3.Focus()
     End Sub
 
     Private Sub TextBoxColumn3_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxColumn3.Leave
@@ -452,7 +452,7 @@ Partial Public Class frmMain
         End If
     End Sub
     Private Sub TextBoxColumn3_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBoxColumn3.KeyDown
-        If (e.KeyValue = 13 Or e.KeyValue = 9) Then TextBoxColumn4.Focus()
+        If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then TextBoxColumn4.Focus()
     End Sub
 
     Private Sub TextBoxColumn4_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxColumn4.Leave
@@ -461,7 +461,7 @@ Partial Public Class frmMain
         End If
     End Sub
     Private Sub TextBoxColumn4_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBoxColumn4.KeyDown
-        If (e.KeyValue = 13 Or e.KeyValue = 9) Then TextBoxColumn5.Focus()
+        If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then TextBoxColumn5.Focus()
     End Sub
 
     Private Sub TextBoxColumn5_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxColumn5.Leave
@@ -471,7 +471,7 @@ Partial Public Class frmMain
     End Sub
     Private Sub TextBoxColumn5_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBoxColumn5.KeyDown
         ' The column boxes form a loop, so Enter or Tab in column 5 returns to column 1.
-        If (e.KeyValue = 13 Or e.KeyValue = 9) Then TextBoxColumn1.Focus()
+        If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then TextBoxColumn1.Focus()
     End Sub
 #End Region
 
@@ -500,7 +500,7 @@ Partial Public Class frmMain
     Private Sub cboFont_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cboFont.KeyDown
         ' While the list is open, Enter and Tab stay in the combo to pick an item.
         If cboFont.DroppedDown = False Then
-            If (e.KeyValue = 13 Or e.KeyValue = 9) Then TextBoxTextHeight.Focus()
+            If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then TextBoxTextHeight.Focus()
         End If
     End Sub
 
@@ -531,7 +531,7 @@ Partial Public Class frmMain
 
     End Sub
     Private Sub cboLineWidth_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cboLineWidth.KeyDown
-        If (e.KeyValue = 13 Or e.KeyValue = 9) Then cboFont.Focus()
+        If (e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Tab) Then cboFont.Focus()
     End Sub
 
 #End Region
