@@ -1,4 +1,4 @@
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 Imports System.Windows.Forms.Form
 
 ''' <summary>

@@ -1,4 +1,4 @@
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 
 ''' <summary>
 ''' Named attributes in the attribute set AttributeListName of a Solid Edge object (a sheet).

@@ -1,6 +1,3 @@
-Imports SolidEdgeFrameworkSupport = SolidEdgeFrameworkSupport_VALRETIA
-Imports SolidEdgeDraft = SolidEdgeDraft_VALRETIA
-
 Imports System.Globalization
 
 Module SE_Dimensions

@@ -10,7 +10,7 @@ Module SE_TolTabelle
     ''' These are set by InitObjects and shared by all callers of the module. TableOnSheet,
     ''' NewTableGenerated and TableDeleted are reset to False on every InitObjects.
     ''' </summary>
-    Friend CurrentSheet As SolidEdgeDraft_VALRETIA.Sheet
+    Friend CurrentSheet As SolidEdgeDraft.Sheet
     Friend TextHeaders As New List(Of String) From {"  Passmaß   ", " Abmaß ", " Höchstmaß ", " Mindestmaß ", " Grenzmaß "}
     Friend TableOnSheet As Boolean = False
     Friend NewTableGenerated As Boolean = False
@@ -18,12 +18,12 @@ Module SE_TolTabelle
 
     Private Const TABLE_LAYER_NAME As String = "Passmaß"
     Private _SEMP As Integer
-    Private _UOMmm As SolidEdgeFramework_VALRETIA.UnitsOfMeasure
+    Private _UOMmm As SolidEdgeFramework.UnitsOfMeasure
     Private _UOMDraftDistanceUnit As Integer = 0
-    Private _DraftDoc As SolidEdgeDraft_VALRETIA.DraftDocument
-    Private _Textboxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes
-    Private _UsedLayer As SolidEdgeFramework_VALRETIA.Layer
-    Private _PMTableLayer As SolidEdgeFramework_VALRETIA.Layer
+    Private _DraftDoc As SolidEdgeDraft.DraftDocument
+    Private _Textboxes As SolidEdgeFrameworkSupport.TextBoxes
+    Private _UsedLayer As SolidEdgeFramework.Layer
+    Private _PMTableLayer As SolidEdgeFramework.Layer
     Private _ClassFitFile As Object = Nothing
 
     ''' <summary>
@@ -31,24 +31,24 @@ Module SE_TolTabelle
     ''' _Textboxes, which the other members use without checking.
     ''' </summary>
     Public Sub InitObjects(ByVal TCInfo As ToolCommandInfo)
-        _DraftDoc = CType(TCInfo.Parent.SEApplication.ActiveDocument, SolidEdgeDraft_VALRETIA.DraftDocument)
+        _DraftDoc = CType(TCInfo.Parent.SEApplication.ActiveDocument, SolidEdgeDraft.DraftDocument)
         _SEMP = TCInfo.Parent.SolidEdgeMPack
         CurrentSheet = _DraftDoc.ActiveSheet
         _UOMmm = _DraftDoc.UnitsOfMeasure
 
         'SE_ClassesFile auslesen und in SE_Dimensions speichern
-        TCInfo.Parent.SEApplication.GetGlobalParameter(SolidEdgeFramework_VALRETIA.ApplicationGlobalConstants.seApplicationGlobalClassFit, _ClassFitFile)
+        TCInfo.Parent.SEApplication.GetGlobalParameter(SolidEdgeFramework.ApplicationGlobalConstants.seApplicationGlobalClassFit, _ClassFitFile)
         SE_Dimensions.SE_ClassesFile = CStr(_ClassFitFile)
         _ClassFitFile = Nothing
 
         ' The draft's distance unit is recorded before it is switched to millimeters. FormatLength
         ' and ParseLength then work in millimeters, and ReleaseObjects puts the recorded unit
         ' back. If ReleaseObjects is not called, the document is left in millimeters.
-        _UOMDraftDistanceUnit = _UOMmm.Item(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit).Units
-        If _UOMmm.Item(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit).Units <> SolidEdgeFramework_VALRETIA.DistanceUnitConstants.igMillimeters Then
-            _UOMmm.Item(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit).Units = SolidEdgeFramework_VALRETIA.DistanceUnitConstants.igMillimeters
+        _UOMDraftDistanceUnit = _UOMmm.Item(SolidEdgeConstants.UnitTypeConstants.igDistanceUnit).Units
+        If _UOMmm.Item(SolidEdgeConstants.UnitTypeConstants.igDistanceUnit).Units <> SolidEdgeFramework.DistanceUnitConstants.igMillimeters Then
+            _UOMmm.Item(SolidEdgeConstants.UnitTypeConstants.igDistanceUnit).Units = SolidEdgeFramework.DistanceUnitConstants.igMillimeters
         End If
-        _Textboxes = CType(CurrentSheet.TextBoxes, SolidEdgeFrameworkSupport_VALRETIA.TextBoxes)
+        _Textboxes = CType(CurrentSheet.TextBoxes, SolidEdgeFrameworkSupport.TextBoxes)
 
         'Übersetzungen
         For i As Integer = 0 To TextHeaders.Count - 1
@@ -68,23 +68,23 @@ Module SE_TolTabelle
         _Textboxes = Nothing
         ' This only writes the unit back when it differs from the one recorded in InitObjects. It
         ' needs _UOMmm, so it must run before the release below.
-        If _UOMmm.Item(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit).Units <> _UOMDraftDistanceUnit Then
-            _UOMmm.Item(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit).Units = _UOMDraftDistanceUnit
+        If _UOMmm.Item(SolidEdgeConstants.UnitTypeConstants.igDistanceUnit).Units <> _UOMDraftDistanceUnit Then
+            _UOMmm.Item(SolidEdgeConstants.UnitTypeConstants.igDistanceUnit).Units = _UOMDraftDistanceUnit
         End If
         ToolBase.ReleaseCOM(_UOMmm)
         ToolBase.ReleaseCOM(CurrentSheet)
         _DraftDoc = Nothing
     End Sub
 
-    Public Function SheetAllowedForPMTable(ByVal ThisSheet As SolidEdgeDraft_VALRETIA.Sheet) As Boolean
-        Dim oSecction As SolidEdgeDraft_VALRETIA.Section = Nothing
+    Public Function SheetAllowedForPMTable(ByVal ThisSheet As SolidEdgeDraft.Sheet) As Boolean
+        Dim oSecction As SolidEdgeDraft.Section = Nothing
         If ThisSheet Is Nothing Then Return False
         Dim Ergebnis As Boolean = False
         Try
             oSecction = ThisSheet.Section
             ' Only working sheets may carry a table. Nothing, an error or any other section type
             ' gives False.
-            Ergebnis = (oSecction.Type = SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igWorkingSection)
+            Ergebnis = (oSecction.Type = SolidEdgeDraft.SheetSectionTypeConstants.igWorkingSection)
         Catch ex As Exception
             ' Fehler, Nichts tun, Fkt gibt Falsch zurück
         Finally
@@ -93,8 +93,8 @@ Module SE_TolTabelle
         Return Ergebnis
     End Function
 
-    Public Function SheetHasPMTable(ByVal ThisSheet As SolidEdgeDraft_VALRETIA.Sheet) As Boolean
-        Dim pmt_Layer As SolidEdgeFramework_VALRETIA.Layer
+    Public Function SheetHasPMTable(ByVal ThisSheet As SolidEdgeDraft.Sheet) As Boolean
+        Dim pmt_Layer As SolidEdgeFramework.Layer
         Dim Ergebnis As Boolean = False
         pmt_Layer = Nothing
         Try
@@ -118,7 +118,7 @@ Module SE_TolTabelle
 
 
     Public Function SetupLayer() As String
-        Dim SElayers As SolidEdgeFramework_VALRETIA.Layers
+        Dim SElayers As SolidEdgeFramework.Layers
         Dim Ergebnis As String = ""
         _PMTableLayer = GetPMLayer()
         SElayers = CurrentSheet.Layers
@@ -159,11 +159,11 @@ Module SE_TolTabelle
         End If
     End Sub
 
-    Private Function GetPMLayer(Optional ByVal ThisSheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing) As SolidEdgeFramework_VALRETIA.Layer
-        Dim Layer As SolidEdgeFramework_VALRETIA.Layer = Nothing
+    Private Function GetPMLayer(Optional ByVal ThisSheet As SolidEdgeDraft.Sheet = Nothing) As SolidEdgeFramework.Layer
+        Dim Layer As SolidEdgeFramework.Layer = Nothing
         Dim TableLayer1 As String
         Dim LayerIdx As Integer
-        Dim SElayers As SolidEdgeFramework_VALRETIA.Layers = If(ThisSheet, CurrentSheet).Layers
+        Dim SElayers As SolidEdgeFramework.Layers = If(ThisSheet, CurrentSheet).Layers
 
         If SElayers.Count > 0 Then
             TableLayer1 = LCase(TABLE_LAYER_NAME)
@@ -209,9 +209,9 @@ Module SE_TolTabelle
     ''' </summary>
     Public Function GetSavedPassTabAttributes(ByRef SaveLocation As PasTabSaveLocation) As TolTableProperties
         Dim NewPasTabAttr As TolTableProperties
-        Dim oSheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing
-        Dim oBgSheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing
-        Dim oSection As SolidEdgeDraft_VALRETIA.Section = Nothing
+        Dim oSheet As SolidEdgeDraft.Sheet = Nothing
+        Dim oBgSheet As SolidEdgeDraft.Sheet = Nothing
+        Dim oSection As SolidEdgeDraft.Section = Nothing
 
         'Defaultwert
         NewPasTabAttr = Nothing
@@ -224,7 +224,7 @@ Module SE_TolTabelle
             Try
                 oSection = oSheet.Section
                 Select Case oSection.Type
-                    Case SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igWorkingSection
+                    Case SolidEdgeDraft.SheetSectionTypeConstants.igWorkingSection
 
                         'erst schauen ob die Attribute direkt im aktuellen Sheet gespeichert sind
                         If TolTableProperties.HasPasTabAttributes(oSheet) Then
@@ -253,7 +253,7 @@ Module SE_TolTabelle
 
                     ' A background sheet is checked only on itself. The result is reported as
                     ' OnBackgroundSheet.
-                    Case SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igBackgroundSection
+                    Case SolidEdgeDraft.SheetSectionTypeConstants.igBackgroundSection
                         If TolTableProperties.HasPasTabAttributes(oSheet) Then
                             SaveLocation = PasTabSaveLocation.OnBackgroundSheet
                             NewPasTabAttr = TolTableProperties.ReadPasTabAttributes(oSheet)
@@ -277,9 +277,9 @@ Module SE_TolTabelle
     ''' Speichert die aktuellen Passmaßtabellen-Attribute in das aktive Sheet bzw. den Background
     ''' </summary>
     Public Sub SavePassTabAttributes(ByVal PasTabAttr As TolTableProperties, ByVal SaveToBackground As Boolean)
-        Dim oSheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing
-        Dim oBgSheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing
-        Dim oSection As SolidEdgeDraft_VALRETIA.Section = Nothing
+        Dim oSheet As SolidEdgeDraft.Sheet = Nothing
+        Dim oBgSheet As SolidEdgeDraft.Sheet = Nothing
+        Dim oSection As SolidEdgeDraft.Section = Nothing
 
         If _DraftDoc.ActiveSheet IsNot Nothing Then
             oSheet = _DraftDoc.ActiveSheet
@@ -288,7 +288,7 @@ Module SE_TolTabelle
                 oSection = oSheet.Section
                 'speichere an gewünschter Stelle die Attribute 
                 Select Case oSection.Type
-                    Case SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igWorkingSection
+                    Case SolidEdgeDraft.SheetSectionTypeConstants.igWorkingSection
                         'falls auf Hintergrund soll, aber keiner da
                         If SaveToBackground = False Then
                             TolTableProperties.SavePasTabAttributes(oSheet, PasTabAttr)
@@ -305,7 +305,7 @@ Module SE_TolTabelle
                             End If
                             Return
                         End If
-                    Case SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igBackgroundSection
+                    Case SolidEdgeDraft.SheetSectionTypeConstants.igBackgroundSection
                         TolTableProperties.SavePasTabAttributes(oSheet, PasTabAttr)
 
                 End Select
@@ -326,14 +326,14 @@ Module SE_TolTabelle
     ''' </summary>
     ''' <remarks>wird benötigt um die eigentliche Arbeitsversion an ein Model zu hängen</remarks>
     Public Sub ClearWorkingPassTabAttributes()
-        Dim oSheet As SolidEdgeDraft_VALRETIA.Sheet = Nothing
-        Dim oSection As SolidEdgeDraft_VALRETIA.Section = Nothing
+        Dim oSheet As SolidEdgeDraft.Sheet = Nothing
+        Dim oSection As SolidEdgeDraft.Section = Nothing
         If _DraftDoc.ActiveSheet IsNot Nothing Then
             oSheet = _DraftDoc.ActiveSheet
             Try
                 oSection = oSheet.Section
                 ' Only working sheets are cleared. Attributes on background sheets are kept.
-                If oSection.Type = SolidEdgeDraft_VALRETIA.SheetSectionTypeConstants.igWorkingSection Then
+                If oSection.Type = SolidEdgeDraft.SheetSectionTypeConstants.igWorkingSection Then
                     TolTableProperties.ClearPasTabAttributes(oSheet)
                 End If
             Catch ex As Exception
@@ -361,7 +361,7 @@ Module SE_TolTabelle
     Public Function GetDraftInfo(ByVal TCInfo As ToolCommandInfo) As String
         Dim iHelp As Integer
         Dim Ergebnis As String = ""
-        Dim oSheetSetup As SolidEdgeDraft_VALRETIA.SheetSetup = CurrentSheet.SheetSetup
+        Dim oSheetSetup As SolidEdgeDraft.SheetSetup = CurrentSheet.SheetSetup
         Try
             ' A sheet without a background throws here. The name line is then left out and the
             ' rest still follows.
@@ -381,7 +381,7 @@ Module SE_TolTabelle
         Dim rowPosX As Double
         Dim rowPosY As Double
         Dim ResultCounter As Integer
-        Dim oSheetSetup As SolidEdgeDraft_VALRETIA.SheetSetup = CurrentSheet.SheetSetup
+        Dim oSheetSetup As SolidEdgeDraft.SheetSetup = CurrentSheet.SheetSetup
         If ProgrBar IsNot Nothing Then ProgrBar.Value = 0
         _PMTableLayer.Show = False  'Tabelle aktual so wird bisherige Tabelle auch ohne Dialog gelöscht
         ClearTable(_Textboxes, _PMTableLayer)
@@ -546,14 +546,14 @@ Module SE_TolTabelle
     Private Function BuildToleranceList(ByVal _ToleranceList As DimTolList, ByVal TabAttributes As TolTableProperties, ByRef ProgrBar As ProgressBar, ByRef CurNLS As NLS, ByRef DimFilter As SE_Dimensions.DimFilterSelection) As Integer
         Dim ResultCounter As Integer = 0
         Dim _DimCount As Integer = 0
-        Dim SEDimensions As SolidEdgeFrameworkSupport_VALRETIA.Dimensions = Nothing
+        Dim SEDimensions As SolidEdgeFrameworkSupport.Dimensions = Nothing
         Dim MPUpdate As Boolean = False
 
         ' If the dimensions collection cannot be read, the count is 0 and an empty list comes
         ' back. An exception on a single dimension only skips that dimension, and oDim is released
         ' on both paths.
         Try
-            SEDimensions = CType(CurrentSheet.Dimensions, SolidEdgeFrameworkSupport_VALRETIA.Dimensions)
+            SEDimensions = CType(CurrentSheet.Dimensions, SolidEdgeFrameworkSupport.Dimensions)
             _DimCount = SEDimensions.Count
         Catch ex As Exception
             _DimCount = 0
@@ -566,7 +566,7 @@ Module SE_TolTabelle
         Dim ConvertErrorString As New StringBuilder
 
         For x As Integer = 1 To _DimCount
-            Dim oDim As SolidEdgeFrameworkSupport_VALRETIA.Dimension = Nothing
+            Dim oDim As SolidEdgeFrameworkSupport.Dimension = Nothing
             Dim sResult As String = ""
             Dim DimFound As Boolean
             Dim PasMerkmal As String
@@ -726,7 +726,7 @@ Module SE_TolTabelle
                                      ByVal Schriftgrad As Double, _
                                      ByRef BoxWidth As Double, _
                                      ByRef BoxHeight As Double)
-        Dim oTextBox As SolidEdgeFrameworkSupport_VALRETIA.TextBox = Nothing
+        Dim oTextBox As SolidEdgeFrameworkSupport.TextBox = Nothing
 
 
         Try
@@ -739,7 +739,7 @@ Module SE_TolTabelle
                 .Edit.TextSize = Schriftgrad
                 .BorderOffset = TabAttributes.RandOffset
                 .Text = TestText
-                .PlacementType = SolidEdgeFrameworkSupport_VALRETIA.TextPlacementTypeConstants.igTextAlignLeft
+                .PlacementType = SolidEdgeFrameworkSupport.TextPlacementTypeConstants.igTextAlignLeft
                 ' The size includes the border offset on both sides. Example: a text width of
                 ' 0.015 with offset 0.001 gives 0.017.
                 BoxWidth = .Width + (2 * .BorderOffset)
@@ -788,7 +788,7 @@ Module SE_TolTabelle
         'wandelt internen SEWert (Meter) in String um
         Try
             ' If formatting fails, the raw internal value in meters is returned without a unit.
-            Return _UOMmm.FormatUnit(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit, Value).ToString
+            Return _UOMmm.FormatUnit(SolidEdgeConstants.UnitTypeConstants.igDistanceUnit, Value).ToString
         Catch ex As Exception
             Return Value.ToString
         End Try
@@ -799,7 +799,7 @@ Module SE_TolTabelle
         'wandelt string zurück in Meterwert
         Try
             ' If parsing fails, the Catch is left without a Return, so the function returns 0.
-            Return CDbl(_UOMmm.ParseUnit(SolidEdgeConstants_VALRETIA.UnitTypeConstants.igDistanceUnit, Text))
+            Return CDbl(_UOMmm.ParseUnit(SolidEdgeConstants.UnitTypeConstants.igDistanceUnit, Text))
         Catch ex As Exception
 
         End Try
@@ -810,18 +810,18 @@ Module SE_TolTabelle
     ''' 80% as long as the sheet width or height count. Example: on a 0.40 wide sheet a horizontal
     ''' line needs a length of 0.32 or more. Returns Nothing unless all four sides were found.
     ''' </summary>
-    Public Function GetDrawingRect(ByVal lines As SolidEdgeFrameworkSupport_VALRETIA.Lines2d, ByVal width As Double, ByVal height As Double) As MyRectangle
+    Public Function GetDrawingRect(ByVal lines As SolidEdgeFrameworkSupport.Lines2d, ByVal width As Double, ByVal height As Double) As MyRectangle
         Dim angle As Integer
-        Dim line As SolidEdgeFrameworkSupport_VALRETIA.Line2d
+        Dim line As SolidEdgeFrameworkSupport.Line2d
 
         Dim capture As Double = 0.8
         Dim startX As Double
         Dim startY As Double
 
-        Dim horizontalLinesUp As New List(Of SolidEdgeFrameworkSupport_VALRETIA.Line2d)
-        Dim horizontalLinesDown As New List(Of SolidEdgeFrameworkSupport_VALRETIA.Line2d)
-        Dim verticalLinesLeft As New List(Of SolidEdgeFrameworkSupport_VALRETIA.Line2d)
-        Dim verticalLinesRight As New List(Of SolidEdgeFrameworkSupport_VALRETIA.Line2d)
+        Dim horizontalLinesUp As New List(Of SolidEdgeFrameworkSupport.Line2d)
+        Dim horizontalLinesDown As New List(Of SolidEdgeFrameworkSupport.Line2d)
+        Dim verticalLinesLeft As New List(Of SolidEdgeFrameworkSupport.Line2d)
+        Dim verticalLinesRight As New List(Of SolidEdgeFrameworkSupport.Line2d)
         Dim rect As MyRectangle
         For lineNr As Integer = 1 To lines.Count
             line = lines.Item(lineNr)
@@ -875,26 +875,26 @@ Module SE_TolTabelle
         ' holds only coordinates and no COM references.
         If horizontalLinesUp.Count > 0 Then
             rect.AddLine(horizontalLinesUp.Last)
-            For Each item As SolidEdgeFrameworkSupport_VALRETIA.Line2d In horizontalLinesUp
+            For Each item As SolidEdgeFrameworkSupport.Line2d In horizontalLinesUp
                 ToolBase.ReleaseCOM(item)
             Next
         End If
         If horizontalLinesDown.Count > 0 Then
             rect.AddLine(horizontalLinesDown.First)
-            For Each item As SolidEdgeFrameworkSupport_VALRETIA.Line2d In horizontalLinesDown
+            For Each item As SolidEdgeFrameworkSupport.Line2d In horizontalLinesDown
                 ToolBase.ReleaseCOM(item)
             Next
         End If
 
         If verticalLinesLeft.Count > 0 Then
             rect.AddLine(verticalLinesLeft.Last)
-            For Each item As SolidEdgeFrameworkSupport_VALRETIA.Line2d In verticalLinesLeft
+            For Each item As SolidEdgeFrameworkSupport.Line2d In verticalLinesLeft
                 ToolBase.ReleaseCOM(item)
             Next
         End If
         If verticalLinesRight.Count > 0 Then
             rect.AddLine(verticalLinesRight.First)
-            For Each item As SolidEdgeFrameworkSupport_VALRETIA.Line2d In verticalLinesRight
+            For Each item As SolidEdgeFrameworkSupport.Line2d In verticalLinesRight
                 ToolBase.ReleaseCOM(item)
             Next
         End If
@@ -908,7 +908,7 @@ Module SE_TolTabelle
         Return rect
     End Function
 
-    Private Function CompareHorizontalList(ByVal lineA As SolidEdgeFrameworkSupport_VALRETIA.Line2d, ByVal lineB As SolidEdgeFrameworkSupport_VALRETIA.Line2d) As Integer
+    Private Function CompareHorizontalList(ByVal lineA As SolidEdgeFrameworkSupport.Line2d, ByVal lineB As SolidEdgeFrameworkSupport.Line2d) As Integer
         Dim startAX As Double
         Dim startAY As Double
         Dim startBX As Double
@@ -920,7 +920,7 @@ Module SE_TolTabelle
         Return startAY.CompareTo(startBY)
     End Function
 
-    Private Function CompareVerticalList(ByVal lineA As SolidEdgeFrameworkSupport_VALRETIA.Line2d, ByVal lineB As SolidEdgeFrameworkSupport_VALRETIA.Line2d) As Integer
+    Private Function CompareVerticalList(ByVal lineA As SolidEdgeFrameworkSupport.Line2d, ByVal lineB As SolidEdgeFrameworkSupport.Line2d) As Integer
         Dim startAX As Double
         Dim startAY As Double
         Dim startBX As Double
@@ -959,11 +959,11 @@ Module SE_TolTabelle
     ''' right edge for the right corners, YMin for the bottom corners and YMax for the top corners.
     ''' </summary>
     Private Sub GetAutoDockPosition(ByVal properties As TolTableProperties, ByRef xStart As Double, ByRef yStart As Double, ByVal tblHeight As Double, ByVal tblWidth As Double)
-        Dim SESheet As SolidEdgeDraft_VALRETIA.Sheet = _DraftDoc.ActiveSheet
-        Dim oBackground As SolidEdgeDraft_VALRETIA.Sheet = Nothing
-        Dim oSheetSetup As SolidEdgeDraft_VALRETIA.SheetSetup = Nothing
-        Dim oBackgroundLines As SolidEdgeFrameworkSupport_VALRETIA.Lines2d = Nothing
-        Dim oBlockOccurrences As SolidEdgeDraft_VALRETIA.BlockOccurrences = Nothing
+        Dim SESheet As SolidEdgeDraft.Sheet = _DraftDoc.ActiveSheet
+        Dim oBackground As SolidEdgeDraft.Sheet = Nothing
+        Dim oSheetSetup As SolidEdgeDraft.SheetSetup = Nothing
+        Dim oBackgroundLines As SolidEdgeFrameworkSupport.Lines2d = Nothing
+        Dim oBlockOccurrences As SolidEdgeDraft.BlockOccurrences = Nothing
 
         Dim rectList As New List(Of MyRectangle)
         Dim rectDrawing As MyRectangle = Nothing
@@ -973,7 +973,7 @@ Module SE_TolTabelle
         Dim backgroundGroup As Integer = 0
         Dim dockSelect As TolTableProperties.TablePosition = properties.SelectPos
 
-        Dim autoAreas As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes = Nothing
+        Dim autoAreas As SolidEdgeFrameworkSupport.TextBoxes = Nothing
 
         ' The frame is searched in a fixed order. First come loose lines on the background. If
         ' there are none, the lines of each group are tried, and the first group that yields a
@@ -990,9 +990,9 @@ Module SE_TolTabelle
                 ToolBase.ReleaseCOM(oBackgroundLines)
 
                 'suche nach gruppen und gib diese aus
-                Dim oGroups As SolidEdgeFrameworkSupport_VALRETIA.Groups = _
-                    CType(oBackground.Groups, SolidEdgeFrameworkSupport_VALRETIA.Groups)
-                Dim oGroup As SolidEdgeFrameworkSupport_VALRETIA.Group = Nothing
+                Dim oGroups As SolidEdgeFrameworkSupport.Groups = _
+                    CType(oBackground.Groups, SolidEdgeFrameworkSupport.Groups)
+                Dim oGroup As SolidEdgeFrameworkSupport.Group = Nothing
 
                 For ii As Integer = 1 To oGroups.Count
                     oGroup = oGroups.Item(ii)
@@ -1014,7 +1014,7 @@ Module SE_TolTabelle
 
                     'wenn noch nicht gefunden -> suche nach blöcken
                     oBlockOccurrences = oBackground.BlockOccurrences
-                    Dim oBlockOccurrence As SolidEdgeDraft_VALRETIA.BlockOccurrence = Nothing
+                    Dim oBlockOccurrence As SolidEdgeDraft.BlockOccurrence = Nothing
 
                     Dim dimDensity As Double = 0.8
                     Dim checkRect As MyRectangle
@@ -1060,22 +1060,22 @@ Module SE_TolTabelle
             For blockNr As Integer = 1 To oBlockOccurrences.Count
 
                 If blockNr <> backgroundBlock Then
-                    Dim oBlockOccurrence As SolidEdgeDraft_VALRETIA.BlockOccurrence = oBlockOccurrences.Item(blockNr)
+                    Dim oBlockOccurrence As SolidEdgeDraft.BlockOccurrence = oBlockOccurrences.Item(blockNr)
                     Dim rectObjectBlock As New MyRectangle(oBlockOccurrence)
                     rectList.Add(rectObjectBlock)
                     ToolBase.ReleaseCOM(oBlockOccurrence)
                 End If
             Next
 
-            autoAreas = CType(oBackground.TextBoxes, SolidEdgeFrameworkSupport_VALRETIA.TextBoxes)
-            For Each item As SolidEdgeFrameworkSupport_VALRETIA.TextBox In autoAreas
+            autoAreas = CType(oBackground.TextBoxes, SolidEdgeFrameworkSupport.TextBoxes)
+            For Each item As SolidEdgeFrameworkSupport.TextBox In autoAreas
                 Dim rectObjectText As New MyRectangle(item)
                 rectList.Add(rectObjectText)
                 ToolBase.ReleaseCOM(item)
             Next
             ' These are the lines of whichever source produced the frame (loose, group or block
             ' view), so the frame's own lines are part of the obstacle list too.
-            For Each item As SolidEdgeFrameworkSupport_VALRETIA.Line2d In oBackgroundLines
+            For Each item As SolidEdgeFrameworkSupport.Line2d In oBackgroundLines
                 Dim rectObjectLine As New MyRectangle(item)
                 rectList.Add(rectObjectLine)
                 ToolBase.ReleaseCOM(item)
@@ -1191,7 +1191,7 @@ Module SE_TolTabelle
     ''' fall out of line.
     ''' </summary>
     Private Sub ZeichneKopfzeile(ByVal TabAttributes As TolTableProperties, ByVal XPos As Double, ByVal YPos As Double, _
-                                ByVal XPositiveDirection As Boolean, ByVal oTextBoxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes)
+                                ByVal XPositiveDirection As Boolean, ByVal oTextBoxes As SolidEdgeFrameworkSupport.TextBoxes)
         Dim StartCol As Double = XPos    'Aktuelle Spalte relativ zum Ursprung
         Dim StartRow As Double = YPos    'Aktuelle Reihe relativ zum Ursprung
 
@@ -1200,40 +1200,40 @@ Module SE_TolTabelle
             With TabAttributes
                 Select Case .TabellenForm
                     Case TolTableProperties.TableForm.Tolerances
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos + .BreiteMass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
                     Case TolTableProperties.TableForm.Limits
 
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos + .BreiteMass
 
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(4), .BreiteGrenzmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(4), .BreiteGrenzmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
                     Case TolTableProperties.TableForm.TolerancesLimits
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos + .BreiteMass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol += .BreiteAbmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(4), .BreiteGrenzmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(4), .BreiteGrenzmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
 
                     Case TolTableProperties.TableForm.ToleranceUpperLower
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos + .BreiteMass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol += .BreiteAbmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(2), .BreiteHoechstmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(2), .BreiteHoechstmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol += TabAttributes.BreiteHoechstmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(3), .BreiteMindestmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(3), .BreiteMindestmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
                     Case TolTableProperties.TableForm.UpperLower
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos + .BreiteMass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(2), .BreiteHoechstmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(2), .BreiteHoechstmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol += .BreiteHoechstmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(3), .BreiteMindestmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(3), .BreiteMindestmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
 
                 End Select
@@ -1249,41 +1249,41 @@ Module SE_TolTabelle
                         ' its right. Example for Tolerances: XPos 0.40, BreiteMass 0.03 and
                         ' BreiteAbmass 0.02 give Passmaß at 0.35 and Abmaß at 0.38.
                         StartCol = XPos - .BreiteMass - .BreiteAbmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteAbmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                     Case TolTableProperties.TableForm.Limits
 
                         StartCol = XPos - .BreiteMass - .BreiteGrenzmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteGrenzmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(4), .BreiteGrenzmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(4), .BreiteGrenzmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
                     Case TolTableProperties.TableForm.TolerancesLimits
                         StartCol = XPos - .BreiteMass - .BreiteAbmass - .BreiteGrenzmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteAbmass - .BreiteGrenzmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteGrenzmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(4), .BreiteGrenzmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(4), .BreiteGrenzmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
                     Case TolTableProperties.TableForm.ToleranceUpperLower
                         StartCol = XPos - .BreiteMass - .BreiteAbmass - .BreiteHoechstmass - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteAbmass - .BreiteHoechstmass - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(1), .BreiteAbmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteHoechstmass - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(2), .BreiteHoechstmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(2), .BreiteHoechstmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(3), .BreiteMindestmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(3), .BreiteMindestmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
                     Case TolTableProperties.TableForm.UpperLower
                         StartCol = XPos - .BreiteMass - .BreiteHoechstmass - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(0), .BreiteMass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteHoechstmass - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(2), .BreiteHoechstmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(2), .BreiteHoechstmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
                         StartCol = XPos - .BreiteMindestmass
-                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(3), .BreiteMindestmass, SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants.igTextHJustCentered)
+                        TextNormal(TabAttributes, oTextBoxes, StartCol, StartRow, TextHeaders(3), .BreiteMindestmass, SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants.igTextHJustCentered)
 
                 End Select
             End With
@@ -1296,7 +1296,7 @@ Module SE_TolTabelle
     ''' cells are always centred.
     ''' </summary>
     Private Sub ZeichneDatenZeile(ByVal TabAttributes As TolTableProperties, ByVal XPos As Double, ByVal YPos As Double, _
-                    ByVal XPositiveDirection As Boolean, ByVal Passung As String, ByVal Toleranz As String, ByVal Hoechstmass As String, ByVal Mindestmass As String, ByVal Grenz As String, ByVal oTextBoxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes)
+                    ByVal XPositiveDirection As Boolean, ByVal Passung As String, ByVal Toleranz As String, ByVal Hoechstmass As String, ByVal Mindestmass As String, ByVal Grenz As String, ByVal oTextBoxes As SolidEdgeFrameworkSupport.TextBoxes)
         Dim StartCol As Double = XPos    'Aktuelle Spalte relativ zum Ursprung
         Dim StartRow As Double = YPos    'Aktuelle Reihe relativ zum Ursprung
 
@@ -1386,7 +1386,7 @@ Module SE_TolTabelle
 
     End Sub
 
-    Private Sub ClearTable(ByVal oTextBoxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes, ByVal TableLayer As SolidEdgeFramework_VALRETIA.Layer)
+    Private Sub ClearTable(ByVal oTextBoxes As SolidEdgeFrameworkSupport.TextBoxes, ByVal TableLayer As SolidEdgeFramework.Layer)
         'Löschen Tabelle
         If TableLayer.IsEmpty = False Then
             Dim CurIdx As Integer
@@ -1402,11 +1402,11 @@ Module SE_TolTabelle
 
     End Sub
 
-    Private Sub TextNormal(ByVal TabAttributes As TolTableProperties, ByVal oTextBoxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes, _
+    Private Sub TextNormal(ByVal TabAttributes As TolTableProperties, ByVal oTextBoxes As SolidEdgeFrameworkSupport.TextBoxes, _
                            ByVal X As Double, ByVal Y As Double, ByVal Text As String, ByVal FeldBreite As Double, _
-                           ByVal HAlign As SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants)
-        Dim oTextBox As SolidEdgeFrameworkSupport_VALRETIA.TextBox = Nothing
-        Dim oTextEdit As SolidEdgeFrameworkSupport_VALRETIA.TextEdit = Nothing
+                           ByVal HAlign As SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants)
+        Dim oTextBox As SolidEdgeFrameworkSupport.TextBox = Nothing
+        Dim oTextEdit As SolidEdgeFrameworkSupport.TextEdit = Nothing
         Try
             ' The box fills the cell inset by RandOffset on every side, from Y to Y + LineHeight.
             ' The next row starts exactly one LineHeight further on. Any error leaves the cell out
@@ -1418,7 +1418,7 @@ Module SE_TolTabelle
 
             oTextBox.BorderLineStyle = "Continuous"
             oTextBox.BorderLineWidth = TabAttributes.LineWidth
-            oTextBox.BorderType = SolidEdgeFrameworkSupport_VALRETIA.TextBorderTypeConstants.igTextBorderLine
+            oTextBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.igTextBorderLine
             oTextBox.BorderOffset = TabAttributes.RandOffset
             oTextEdit.TextSize = TabAttributes.Schriftgrad
             oTextEdit.Font = TabAttributes.Schriftart
@@ -1434,11 +1434,11 @@ Module SE_TolTabelle
         End Try
     End Sub
 
-    Private Sub TextHalbe(ByVal TabAttributes As TolTableProperties, ByVal SETextBoxes As SolidEdgeFrameworkSupport_VALRETIA.TextBoxes, _
+    Private Sub TextHalbe(ByVal TabAttributes As TolTableProperties, ByVal SETextBoxes As SolidEdgeFrameworkSupport.TextBoxes, _
                           ByVal X As Double, ByVal Y As Double, ByVal Text As String, ByVal FeldBreite As Double, _
-                          ByVal HAlign As SolidEdgeFrameworkSupport_VALRETIA.TextHorizontalAlignmentConstants)
-        Dim oTextBox As SolidEdgeFrameworkSupport_VALRETIA.TextBox = Nothing
-        Dim oTextEdit As SolidEdgeFrameworkSupport_VALRETIA.TextEdit = Nothing
+                          ByVal HAlign As SolidEdgeFrameworkSupport.TextHorizontalAlignmentConstants)
+        Dim oTextBox As SolidEdgeFrameworkSupport.TextBox = Nothing
+        Dim oTextEdit As SolidEdgeFrameworkSupport.TextEdit = Nothing
         Try
             oTextBox = SETextBoxes.AddByTwoPoints(X + TabAttributes.RandOffset, Y + TabAttributes.RandOffset, 0.0, _
                                  X + FeldBreite - TabAttributes.RandOffset, Y + TabAttributes.LineHeight - TabAttributes.RandOffset, 0.0)
@@ -1447,7 +1447,7 @@ Module SE_TolTabelle
 
             oTextBox.BorderLineStyle = "Continuous"
             oTextBox.BorderLineWidth = TabAttributes.LineWidth
-            oTextBox.BorderType = SolidEdgeFrameworkSupport_VALRETIA.TextBorderTypeConstants.igTextBorderLine
+            oTextBox.BorderType = SolidEdgeFrameworkSupport.TextBorderTypeConstants.igTextBorderLine
             ' Half font size lets two stacked lines fit into one cell. Example: Schriftgrad 0.0035
             ' gives 0.00175 per line.
             oTextBox.Edit.TextSize = TabAttributes.Schriftgrad / 2
@@ -1485,7 +1485,7 @@ Module SE_TolTabelle
             AddPoint(xmax, ymax)
         End Sub
 
-        Public Sub New(ByVal BOcc As SolidEdgeDraft_VALRETIA.BlockOccurrence)
+        Public Sub New(ByVal BOcc As SolidEdgeDraft.BlockOccurrence)
             MyBase.New()
             Dim xmin, ymin, xmax, ymax As Double
             If Not BOcc Is Nothing Then
@@ -1498,7 +1498,7 @@ Module SE_TolTabelle
             End If
         End Sub
 
-        Public Sub New(ByVal TBox As SolidEdgeFrameworkSupport_VALRETIA.TextBox)
+        Public Sub New(ByVal TBox As SolidEdgeFrameworkSupport.TextBox)
             MyBase.New()
             Dim xmin, ymin, xmax, ymax As Double
             If Not TBox Is Nothing Then
@@ -1511,7 +1511,7 @@ Module SE_TolTabelle
             End If
         End Sub
 
-        Public Sub New(ByVal Line As SolidEdgeFrameworkSupport_VALRETIA.Line2d)
+        Public Sub New(ByVal Line As SolidEdgeFrameworkSupport.Line2d)
             MyBase.New()
             Dim xmin, ymin, xmax, ymax As Double
             If Not Line Is Nothing Then
@@ -1529,7 +1529,7 @@ Module SE_TolTabelle
         ''' Extends the area by the line's range. Called once per frame side, it yields the bounding
         ''' box of the four frame lines.
         ''' </summary>
-        Public Sub AddLine(ByVal Line As SolidEdgeFrameworkSupport_VALRETIA.Line2d)
+        Public Sub AddLine(ByVal Line As SolidEdgeFrameworkSupport.Line2d)
             Dim xmin, ymin, xmax, ymax As Double
             If Not Line Is Nothing Then
                 Try

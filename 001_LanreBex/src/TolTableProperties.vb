@@ -1,6 +1,6 @@
 Option Explicit On
 Option Strict On
-Imports SolidEdgeDraft_VALRETIA
+Imports SolidEdgeDraft
 Imports System.ComponentModel
 
 ''' <summary>

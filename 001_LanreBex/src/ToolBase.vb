@@ -1,4 +1,4 @@
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 Imports System.Windows.Forms
 Imports System.IO
 Imports System.Runtime.InteropServices
@@ -90,7 +90,7 @@ Module ToolBase
     ''' taken first. With Change = False, the stored FrmLeft/FrmTop are used. Both are written back
     ''' ByRef.
     ''' </summary>
-    Public Sub SetFormMode(ByRef ThisForm As Form, ByRef SEAppl As SolidEdgeFramework_VALRETIA.Application, ByVal Change As Boolean, ByVal FrmFloating As Boolean, _
+    Public Sub SetFormMode(ByRef ThisForm As Form, ByRef SEAppl As SolidEdgeFramework.Application, ByVal Change As Boolean, ByVal FrmFloating As Boolean, _
                          ByRef FrmLeft As Integer, ByRef FrmTop As Integer)
         'wenn bound
 
@@ -216,7 +216,7 @@ Module ToolBase
 
     End Sub
 
-    Private Sub GetFormAppPosition(ByRef oApp As SolidEdgeFramework_VALRETIA.Application, ByRef xPos As Integer, ByRef yPos As Integer)
+    Private Sub GetFormAppPosition(ByRef oApp As SolidEdgeFramework.Application, ByRef xPos As Integer, ByRef yPos As Integer)
 
         Dim r As Rectangle
         Dim p As Point
@@ -253,7 +253,7 @@ Module ToolBase
     ''' Returns the third dot-separated part of the version as a number, for example "1.2.3" gives
     ''' 3. Returns -1 if there are fewer than three parts or the part is not numeric.
     ''' </summary>
-    Friend Function GetSEMPVersion(ByVal Appl As SolidEdgeFramework_VALRETIA.Application) As Integer
+    Friend Function GetSEMPVersion(ByVal Appl As SolidEdgeFramework.Application) As Integer
         Dim Version As String
         Dim VersionParts() As String
         Dim VerInt As Integer
@@ -278,7 +278,7 @@ Module ToolBase
     ''' Any exception from the COM property is swallowed, so a status bar failure never stops a
     ''' command.
     ''' </summary>
-    Friend Sub SetStatusBar(ByRef SEAppl As SolidEdgeFramework_VALRETIA.Application, ByVal text As String)
+    Friend Sub SetStatusBar(ByRef SEAppl As SolidEdgeFramework.Application, ByVal text As String)
         Try
             SEAppl.StatusBar = text
         Catch ex As Exception
@@ -290,7 +290,7 @@ Module ToolBase
     ''' <summary>
     ''' Returns "" when reading the status bar fails.
     ''' </summary>
-    Friend Function GetStatusBar(ByRef SEAppl As SolidEdgeFramework_VALRETIA.Application) As String
+    Friend Function GetStatusBar(ByRef SEAppl As SolidEdgeFramework.Application) As String
         Dim text As String = ""
 
         Try

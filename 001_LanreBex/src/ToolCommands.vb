@@ -1,4 +1,4 @@
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 
 Namespace VALRETIA.Framework
 
@@ -12,7 +12,7 @@ Namespace VALRETIA.Framework
 
         Friend Property NLS As NLS
         Friend Property Options As ClsOptions
-        Friend Property SEApplication As SolidEdgeFramework_VALRETIA.Application
+        Friend Property SEApplication As SolidEdgeFramework.Application
         ''' <summary>When True, GetUpdatedUICommand asks GetActivation for the command state.</summary>
         Friend Property TestActivation As Boolean
         Friend Property CurrentCommand As ToolCommandInfo
@@ -48,7 +48,7 @@ Namespace VALRETIA.Framework
         End Sub
 
         ''' <summary>The command flags: enabled (1) only while the active document is a draft.</summary>
-        Friend Function GetActivation(ByVal Index As Short, ByVal Application As SolidEdgeFramework_VALRETIA.Application) As Integer
+        Friend Function GetActivation(ByVal Index As Short, ByVal Application As SolidEdgeFramework.Application) As Integer
             If Application IsNot Nothing AndAlso Application.ActiveDocumentType = DocumentTypeConstants.igDraftDocument Then Return 1
             Return 0
         End Function

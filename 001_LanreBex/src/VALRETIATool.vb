@@ -1,4 +1,4 @@
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 Imports VALRETIATool.VALRETIAToolInterfaces
 Imports System.IO
 Imports System.Windows.Forms
@@ -156,7 +156,7 @@ Public Class VALRETIATool
     ''' </summary>
     Private m_Environments(MY_TOOL_COMMAND_COUNT - 1) As strucEnvCommands
 
-    Private m_SEApplication As SolidEdgeFramework_VALRETIA.Application
+    Private m_SEApplication As SolidEdgeFramework.Application
     Private m_MyCommands As ClsToolCommands
     Private m_Nls As NLS
     Private m_culture As String
@@ -378,7 +378,7 @@ Public Class VALRETIATool
     '''<summary>
     ''' check Solid Edge Version
     '''</summary>
-    Private Function CheckSEVersion(ByVal Application As SolidEdgeFramework_VALRETIA.Application, ByVal TestVersion As Integer) As Boolean
+    Private Function CheckSEVersion(ByVal Application As SolidEdgeFramework.Application, ByVal TestVersion As Integer) As Boolean
         Dim SEVersion As String
         Dim Versionen() As String
 

@@ -1,7 +1,7 @@
 #Region " Imports "
 Imports System.Runtime.InteropServices
 Imports LanreBex.SE_TolTabelle
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 Imports LanreBex.SolidEdgeFramework_Support
 Imports LanreBex.Geometry
 #End Region

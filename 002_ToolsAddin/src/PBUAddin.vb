@@ -3,7 +3,7 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 Imports System.Reflection
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 Imports System.IO
 Imports log4net
 Imports log4net.Config
@@ -52,8 +52,8 @@ Public Class PBUAddin
 
         m_addin = AddInInstance
         ' Throws InvalidCastException if the passed object does not implement
-        ' SolidEdgeFramework_VALRETIA.Application.
-        m_application = DirectCast(Application, SolidEdgeFramework_VALRETIA.Application)
+        ' SolidEdgeFramework.Application.
+        m_application = DirectCast(Application, SolidEdgeFramework.Application)
         Dim myMajorVersion As Integer
         Dim sver As String = m_application.Version
         Dim strs() As String = sver.Split(New Char() {"."c})
@@ -209,9 +209,9 @@ Public Class PBUAddin
         ' only once at least one button is found, so until then the search repeats on every UI
         ' update.
         If _DoInitButtons Then
-            Dim SeEnv As SolidEdgeFramework_VALRETIA.Environment
-            Dim cmdbtn As SolidEdgeFramework_VALRETIA.CommandBarButton = Nothing
-            Dim cmdbars As SolidEdgeFramework_VALRETIA.CommandBars = Nothing
+            Dim SeEnv As SolidEdgeFramework.Environment
+            Dim cmdbtn As SolidEdgeFramework.CommandBarButton = Nothing
+            Dim cmdbars As SolidEdgeFramework.CommandBars = Nothing
             SeEnv = m_application.Environments.Item(m_application.ActiveEnvironment)
             cmdbars = SeEnv.CommandBars
             Dim cmdIndex As Integer

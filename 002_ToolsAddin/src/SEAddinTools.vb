@@ -1,5 +1,5 @@
 Imports System.Text
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 Imports log4net
 
 ''' <summary>
@@ -81,7 +81,7 @@ Class SEAddinTools
         End Set
     End Property
 
-    Public Sub GetPBUSETools(ByVal SEAppl As SolidEdgeFramework_VALRETIA.Application, ByVal MyCulture As String,
+    Public Sub GetPBUSETools(ByVal SEAppl As SolidEdgeFramework.Application, ByVal MyCulture As String,
                             MyNLS As NLS, ByVal TestMode As Boolean)
         If TestMode Then
             ' This raises only this class's logger to Debug.

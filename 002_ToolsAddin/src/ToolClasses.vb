@@ -1,5 +1,5 @@
 Imports VALRETIATool.VALRETIAToolInterfaces
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 
 ''' <summary>
 ''' Environments are sorted by lowercase CATID. AddEnvironment and ContainsKey lower-case the key

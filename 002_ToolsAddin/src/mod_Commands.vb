@@ -1,10 +1,10 @@
 Imports System.Runtime.InteropServices
 Imports System.IO
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 Imports log4net
 Imports System.Reflection
 Imports INIFileInteropVB.INIFile
-Imports SolidEdgeInstallData_VALRETIA
+Imports SolidEdgeInstallData
 Imports INIFileInteropVB
 
 Module mod_Commands
@@ -62,7 +62,7 @@ Module mod_Commands
         End With
     End Sub
 
-    Sub InitCommands(ByVal CurrentSeVersion As Integer, ByVal SEAppl As SolidEdgeFramework_VALRETIA.Application)
+    Sub InitCommands(ByVal CurrentSeVersion As Integer, ByVal SEAppl As SolidEdgeFramework.Application)
         Dim strLang As String
         Dim dgbModus As Boolean
 

@@ -6,7 +6,7 @@
 '   Host properties DRAWING the fit table tool's "table properties" dialog
 Imports System.IO
 Imports Microsoft.Win32
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 Imports VALRETIATool.VALRETIAToolInterfaces
 
 Module Program
@@ -121,7 +121,7 @@ Module Program
     Sub RunTool(ByVal Mode As String, ByVal Drawing As String)
         Dim App As New Application
         Dim Doc = DrawingFile.Open(App, Drawing)
-        Dim Culture As String = Globalization.CultureInfo.GetCultureInfo(SolidEdgeInstallData_VALRETIA.SEInstallData.LanguageID).Name
+        Dim Culture As String = Globalization.CultureInfo.GetCultureInfo(SolidEdgeInstallData.SEInstallData.LanguageID).Name
         Dim ToolAssembly = Reflection.Assembly.LoadFrom(Path.Combine(My.Application.Info.DirectoryPath, "Tools", "LanreBex.dll"))
         Dim Info = CType(Activator.CreateInstance(ToolAssembly.GetType("LanreBex.VALRETIAToolInfo")), IPBUToolInfo)
         Dim Tool = CType(Activator.CreateInstance(ToolAssembly.GetType("LanreBex.VALRETIATool")), IPBUTool)
@@ -142,7 +142,7 @@ Module Program
 
         Dim Sheet = Doc.ActiveSheet
         Console.WriteLine("== Table on sheet " & Sheet.Name & ", layer Passmaß (mm: x y width height, text)")
-        For Each Box As SolidEdgeFrameworkSupport_VALRETIA.TextBox In Sheet.TextBoxes
+        For Each Box As SolidEdgeFrameworkSupport.TextBox In Sheet.TextBoxes
             If Box.Layer = "Passmaß" Then
                 Console.WriteLine(String.Format(Globalization.CultureInfo.InvariantCulture, "{0,7:0.00} {1,7:0.00} {2,6:0.00} {3,5:0.00}  {4}",
                                   Box.X * 1000, Box.Y * 1000, Box.Width * 1000, Box.Height * 1000, Box.Text.Replace(vbLf, " / ")))

@@ -1,9 +1,9 @@
 ' Stand-in of Solid Edge (the host CAD system): the draft document and its sheets. Not the real
 ' interop; only what the fit table tool calls.
-Imports SolidEdgeFramework_VALRETIA
-Imports SolidEdgeFrameworkSupport_VALRETIA
+Imports SolidEdgeFramework
+Imports SolidEdgeFrameworkSupport
 
-Namespace SolidEdgeDraft_VALRETIA
+Namespace SolidEdgeDraft
 
     Public Enum SheetSectionTypeConstants
         igWorkingSection = 0

@@ -3,9 +3,9 @@
 Imports System.Globalization
 Imports System.IO
 Imports System.Xml.Linq
-Imports SolidEdgeFramework_VALRETIA
-Imports SolidEdgeFrameworkSupport_VALRETIA
-Imports SolidEdgeDraft_VALRETIA
+Imports SolidEdgeFramework
+Imports SolidEdgeFrameworkSupport
+Imports SolidEdgeDraft
 
 ''' <summary>
 ''' &lt;Drawing version language classFit units&gt; holds &lt;Sheet name section
@@ -40,7 +40,7 @@ Public Module DrawingFile
         Dim Root As XElement = XDocument.Parse(File.ReadAllText(FileName)).Root
         Dim Doc As New DraftDocument With {.Name = Path.GetFileName(FileName), .FullName = Path.GetFullPath(FileName), .Application = App}
         App.Version = Txt(Root, "version", App.Version)
-        SolidEdgeInstallData_VALRETIA.SEInstallData.LanguageID = CInt(Num(Root, "language", 1031))
+        SolidEdgeInstallData.SEInstallData.LanguageID = CInt(Num(Root, "language", 1031))
         Dim ClassFit As String = Txt(Root, "classFit", "ClassFits.txt")
         App.GlobalParameters(ApplicationGlobalConstants.seApplicationGlobalClassFit) =
             Path.Combine(Path.GetDirectoryName(GetType(DrawingFile).Assembly.Location), ClassFit)
@@ -116,7 +116,7 @@ Public Module DrawingFile
     ''' <summary>Writes the document back to its file, text boxes, layers and attributes included.</summary>
     Public Sub Save(ByVal Doc As DraftDocument, ByVal FileName As String)
         Dim App As Application = Doc.Application
-        Dim Root = <Drawing version=<%= App.Version %> language=<%= SolidEdgeInstallData_VALRETIA.SEInstallData.LanguageID %>
+        Dim Root = <Drawing version=<%= App.Version %> language=<%= SolidEdgeInstallData.SEInstallData.LanguageID %>
                        classFit=<%= Path.GetFileName(CStr(App.GlobalParameters(ApplicationGlobalConstants.seApplicationGlobalClassFit))) %>
                        units=<%= CType(Doc.UnitsOfMeasure.Item(1).Units, DistanceUnitConstants).ToString %>>
                        <%= From Sh In Doc.Sheets Select

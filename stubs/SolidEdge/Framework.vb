@@ -3,7 +3,7 @@
 ' table tool call.
 Imports System.Runtime.InteropServices
 
-Namespace SolidEdgeFramework_VALRETIA
+Namespace SolidEdgeFramework
 
     Public Enum SeConnectMode
         seConnectAtStartup = 0
@@ -184,7 +184,7 @@ Namespace SolidEdgeFramework_VALRETIA
 
         Public ReadOnly Property ActiveDocumentType As DocumentTypeConstants
             Get
-                If TypeOf ActiveDocument Is SolidEdgeDraft_VALRETIA.DraftDocument Then Return DocumentTypeConstants.igDraftDocument
+                If TypeOf ActiveDocument Is SolidEdgeDraft.DraftDocument Then Return DocumentTypeConstants.igDraftDocument
                 Return DocumentTypeConstants.igUnknownDocument
             End Get
         End Property
@@ -209,7 +209,7 @@ Namespace SolidEdgeFramework_VALRETIA
     End Class
 
     Public Class Layer
-        Friend Owner As SolidEdgeDraft_VALRETIA.Sheet
+        Friend Owner As SolidEdgeDraft.Sheet
         Public Property Name As String
         Public Property Show As Boolean = True
         Public Property Locatable As Boolean = True
@@ -232,7 +232,7 @@ Namespace SolidEdgeFramework_VALRETIA
 
     Public Class Layers
         Friend ReadOnly List As New List(Of Layer)
-        Friend Owner As SolidEdgeDraft_VALRETIA.Sheet
+        Friend Owner As SolidEdgeDraft.Sheet
         Public Property ActiveLayer As Layer
 
         Public ReadOnly Property Count As Integer
@@ -338,13 +338,13 @@ Namespace SolidEdgeFramework_VALRETIA
 
 End Namespace
 
-Namespace SolidEdgeConstants_VALRETIA
+Namespace SolidEdgeConstants
     Public Enum UnitTypeConstants
         igDistanceUnit = 1
     End Enum
 End Namespace
 
-Namespace SolidEdgeInstallData_VALRETIA
+Namespace SolidEdgeInstallData
     ''' <summary>The host's installation data: only its language.</summary>
     Public Class SEInstallData
         ''' <summary>The installation's language id (LCID); 1031 is German.</summary>

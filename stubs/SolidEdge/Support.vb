@@ -1,8 +1,8 @@
 ' Stand-in of Solid Edge (the host CAD system): text boxes, dimensions, lines and groups. Not the
 ' real interop; only what the fit table tool calls.
-Imports SolidEdgeDraft_VALRETIA
+Imports SolidEdgeDraft
 
-Namespace SolidEdgeFrameworkSupport_VALRETIA
+Namespace SolidEdgeFrameworkSupport
 
     ''' <summary>A 1-based collection, as the host's collections are.</summary>
     Public Class Collection1(Of T)

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports SolidEdgeDraft_VALRETIA
+Imports SolidEdgeDraft
 Imports LanreBex.TolTableProperties
 
 ' The tool keeps the open drawing in module fields (SE_TolTabelle), as Solid Edge runs one command
@@ -13,7 +13,7 @@ Imports LanreBex.TolTableProperties
 ''' </summary>
 Public Class DialogTests
     Inherits TestBase
-    Private ReadOnly App As New SolidEdgeFramework_VALRETIA.Application
+    Private ReadOnly App As New SolidEdgeFramework.Application
     Private ReadOnly Doc As DraftDocument
     Private ReadOnly Tool As New VALRETIATool
 
@@ -63,7 +63,7 @@ Public Class DialogTests
         Return String.Join("|", Texts)
     End Function
 
-    Private Function Table() As List(Of SolidEdgeFrameworkSupport_VALRETIA.TextBox)
+    Private Function Table() As List(Of SolidEdgeFrameworkSupport.TextBox)
         Return Doc.ActiveSheet.TextBoxes.All.Where(Function(b) b.Layer = "Passmaß").ToList
     End Function
 

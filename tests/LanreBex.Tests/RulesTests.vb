@@ -1,8 +1,8 @@
 Imports System.ComponentModel
 Imports System.Globalization
 Imports System.IO
-Imports SolidEdgeDraft_VALRETIA
-Imports SolidEdgeFrameworkSupport_VALRETIA
+Imports SolidEdgeDraft
+Imports SolidEdgeFrameworkSupport
 Imports LanreBex.Geometry
 
 Public Class RulesTests

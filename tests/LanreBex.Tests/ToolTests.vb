@@ -1,8 +1,8 @@
 Imports System.Globalization
 Imports System.IO
-Imports SolidEdgeFramework_VALRETIA
-Imports SolidEdgeDraft_VALRETIA
-Imports SolidEdgeFrameworkSupport_VALRETIA
+Imports SolidEdgeFramework
+Imports SolidEdgeDraft
+Imports SolidEdgeFrameworkSupport
 Imports Pos = LanreBex.TolTableProperties.TablePosition
 
 ' The tool keeps the drawing in module fields and the options in one profile file: no parallel runs.

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports Microsoft.Win32
-Imports SolidEdgeFramework_VALRETIA
+Imports SolidEdgeFramework
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -139,7 +139,7 @@ Public Class AddinTests
         Assert.Equal(1, Events.RaiseCommandUpdateUI(400))
         Assert.Equal(0, Events.RaiseCommandUpdateUI(9900))
         Events.RaiseCommand(9900)
-        Dim Sheet = CType(App.ActiveDocument, SolidEdgeDraft_VALRETIA.DraftDocument).ActiveSheet
+        Dim Sheet = CType(App.ActiveDocument, SolidEdgeDraft.DraftDocument).ActiveSheet
         Assert.Equal(0, Sheet.TextBoxes.Count)
         Events.RaiseCommand(400)
         Assert.Contains(Sheet.TextBoxes.All, Function(t) t.Layer = "Passmaß" AndAlso t.Text = "Ø25 H7")

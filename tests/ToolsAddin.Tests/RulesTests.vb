@@ -188,11 +188,11 @@ Public Class RulesTests
 
     <Fact>
     Public Sub LanguageIsUserThenSolidEdgeThenSystem()
-        Dim App As New SolidEdgeFramework_VALRETIA.Application
+        Dim App As New SolidEdgeFramework.Application
         Dim Key = Function() Registry.CurrentUser.CreateSubKey("Software\PBU\SE Tools")
         Dim Culture = Function() Registry.CurrentUser.OpenSubKey("Software\PBU\SE Tools").GetValue("DefaultCulture")
         Key().DeleteValue("DefaultCulture", False)
-        SolidEdgeInstallData_VALRETIA.SEInstallData.LanguageID = 1033
+        SolidEdgeInstallData.SEInstallData.LanguageID = 1033
         InitCommands(106, App)
         Assert.Equal("en-US", m_NLS.Language)
         Assert.Equal("en-US", Culture())
@@ -202,11 +202,11 @@ Public Class RulesTests
         Assert.Equal("de-DE", m_NLS.Language)
 
         Key().DeleteValue("DefaultCulture")
-        SolidEdgeInstallData_VALRETIA.SEInstallData.LanguageID = 127
+        SolidEdgeInstallData.SEInstallData.LanguageID = 127
         Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("en-US")
         InitCommands(106, App)
         Assert.Equal("en-US", Culture())
-        SolidEdgeInstallData_VALRETIA.SEInstallData.LanguageID = 1031
+        SolidEdgeInstallData.SEInstallData.LanguageID = 1031
         Key().SetValue("DefaultCulture", "en-US")
     End Sub
 End Class
